@@ -570,7 +570,6 @@ Public Class BarsDraw
         Dim br1 As Brush = New SolidBrush(Color.Black)
         kgr.DrawString(Title, kfa, br1, 20, 20)
         kgr.DrawImage(PictureBox1.Image, 20, 60, 600, 450)
-        kgr.Dispose()
     End Sub
 
     ''' <summary>

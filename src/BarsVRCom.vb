@@ -1087,6 +1087,84 @@ Module BarsVRCom
         End If
     End Sub
     ''' <summary>
+    ''' Reads every output step of Fy into tval(1..n), the time (the angle for KAnal = 1), and
+    ''' gval(1..n, ...), the variable KvalueG of each node or element KPgraph(1..NPgraph), and
+    ''' returns n. KindGraph 1 takes δX, δY, θ (KvalueG 1 to 3) from the displacement block; a
+    ''' node without that column gives 0. KindGraph 2 takes the BarsVRPos5 stress variable
+    ''' (KvalueG 1 to 7) of each of the element's two end rows, in columns 2j-1 and 2j.
+    ''' </summary>
+    Public Function GraphDataIn(ByRef tval() As Single, ByRef gval(,) As Single) As Integer
+        Dim rd As String
+        Dim cdata() As String
+        Dim pre(9), av As Single
+        Dim i, j, m, n, nc, kelem As Integer
+        Dim tl As New System.Collections.Generic.List(Of Single)
+        Dim gl As New System.Collections.Generic.List(Of Single())
+        Dim sr As New System.IO.StreamReader(Fy)
+        nc = NPgraph
+        If KindGraph = 2 Then nc = 2 * NPgraph
+        kelem = 9
+        If Ntype = 1 Then kelem = 4
+        Do
+            rd = sr.ReadLine()
+            If rd Is Nothing Then Exit Do
+            cdata = rd.Split(","c)
+            If cdata(0) = "＜時間メッシュ番号、時間＞" Or cdata(0) = "＜周期内メッシュ番号、角度、周期内時間＞" Then
+                tl.Add(CSng(cdata(2)))
+                Dim row(nc) As Single
+                If KindGraph = 1 Then
+                    Do
+                    Loop Until sr.ReadLine() = "＜変位データ＞"
+                    sr.ReadLine()
+                    For i = 1 To Npoint
+                        cdata = sr.ReadLine().Split(","c)
+                        For j = 1 To NPgraph
+                            If KPgraph(j) = i And cdata.Length > KvalueG + 1 Then row(j) = CSng(cdata(KvalueG + 1))
+                        Next j
+                    Next i
+                Else
+                    Do
+                    Loop Until sr.ReadLine() = "＊＊ 応力・軸力等の出力 ＊＊"
+                    sr.ReadLine()
+                    For i = 1 To 2 * Nelem
+                        cdata = sr.ReadLine().Split(","c)
+                        For m = 1 To kelem
+                            pre(m) = CSng(cdata(m + 2))
+                        Next m
+                        Select Case KvalueG
+                            Case 3
+                                av = Math.Max(pre(5), pre(6))
+                            Case 4
+                                av = Math.Min(pre(5), pre(6))
+                            Case 5
+                                av = Math.Max(pre(7), pre(8))
+                            Case 6
+                                av = Math.Min(pre(7), pre(8))
+                            Case 7
+                                av = Math.Abs(pre(kelem))
+                            Case Else
+                                av = pre(1)
+                        End Select
+                        For j = 1 To NPgraph
+                            If KPgraph(j) = CInt(cdata(1)) Then row(2 * j - 1 + (i - 1) Mod 2) = av
+                        Next j
+                    Next i
+                End If
+                gl.Add(row)
+            End If
+        Loop
+        sr.Close()
+        n = tl.Count
+        ReDim tval(n), gval(n, nc)
+        For i = 1 To n
+            tval(i) = tl(i - 1)
+            For j = 1 To nc
+                gval(i, j) = gl(i - 1)(j)
+            Next j
+        Next i
+        GraphDataIn = n
+    End Function
+    ''' <summary>
     ''' Every material property except the second must be positive; the second may be zero or
     ''' negative. kh = -1 at the first failure.
     ''' </summary>

@@ -418,7 +418,6 @@ Public Class BarsVRPos3
         ' The picture is printed at a fixed 600 x 450, so a larger full-screen picture is scaled
         ' down into it.
         gr.DrawImage(PictureBox1.Image, 20, 120, 600, 450)
-        gr.Dispose()
     End Sub
 
     Private Sub DrawAreaSet()

@@ -765,7 +765,6 @@ Public Class BarsVRPos6
         gr.DrawString(sbuf, fnt10, sb, 20, 100)
         ' Prints the whole bitmap at scale 1, not the zoomed or panned screen view.
         gr.DrawImage(PictureBox1.Image, 20, 120, 600, 450)
-        gr.Dispose()
     End Sub
     '
     Private Sub BarsVRPos6_KeyPress(ByVal sender As Object,
