@@ -1,0 +1,71 @@
+Imports System.Collections.Generic
+Imports System.Linq
+
+''' <summary>
+''' Builds analysis data the way jobs 3 and 4 do: the structure file, the mass matrix from
+''' BarsVRCal3a (its save question answered No), then one excitation, written by DfileOutU.
+''' </summary>
+Friend Module Analysis
+    ' Force in X at node 2; for KAnal 0 a table of NvibTime + 1 rows, for KAnal 1 amplitude 10 at 2 Hz.
+    Public Function MakeData(ByVal dir As String, ByVal kind As Integer, Optional ByVal struct As String = "frame.dat") As String
+        Dim fm = Path.Combine(dir, Path.GetFileNameWithoutExtension(struct) & kind & "VR.dat")
+        Run(Sub()
+                Fbars = Path.Combine(dir, struct)
+                Dfile2InputU(Fbars)
+                ReDim RouMat(Nmat)
+                For i = 1 To Nmat : RouMat(i) = 7.85 : Next
+                Kboundfree = 0
+                Answers.Enqueue("No")
+                Dim cal As New BarsVRCal3a
+                cal.Show()
+                KindVEqua = 1 : KindDamp = 0 : CoeffM = 0.1 : CoeffK = 0.001 : Ndamp = 0
+                KAnal = kind : KindLvib = 0
+                NPvib = 1 : NLvib = 1
+                ReDim KPvib(1), JLoadVib(1, 3)
+                KPvib(1) = 2 : JLoadVib(1, 1) = 1
+                If kind = 0 Then
+                    NvibTime = 2
+                    ReDim FLvibTime(2, 1)
+                    FLvibTime(1, 1) = 10
+                Else
+                    FreqLVib = 2
+                    ReDim DataFreq(1, 2)
+                    DataFreq(1, 1) = 10
+                End If
+                DfileOutU(fm)
+            End Sub)
+        Return fm
+    End Function
+
+    ' Runs the menu's calculation (job 5) of fm into fm's name & ".rep".
+    Public Function Calculate(ByVal fm As String) As String
+        Dim fy = Path.ChangeExtension(fm, ".rep")
+        Run(Sub()
+                Dim menu As New BarsVRMenu
+                menu.Show()
+                menu.TextBox2.Text = fm
+                SavePath = fy
+                menu.Button6.PerformClick()
+            End Sub)
+        Return fy
+    End Function
+
+    ' The value rows of every output step that follow a block marker, split at the commas.
+    Public Function Rows(ByVal fy As String, ByVal marker As String, ByVal count As Integer) As List(Of String())
+        Dim lines = File.ReadAllLines(fy)
+        Dim res As New List(Of String())
+        For i = 0 To lines.Length - 1
+            If lines(i) = marker Then
+                For j = i + 2 To i + 1 + count
+                    res.Add(lines(j).Split(","c))
+                Next
+            End If
+        Next
+        Return res
+    End Function
+
+    ' Field 1 of the summary line that starts with label.
+    Public Function Summary(ByVal fy As String, ByVal label As String) As String()
+        Return File.ReadAllLines(fy).First(Function(l) l.StartsWith(label & ",")).Split(","c)
+    End Function
+End Module

@@ -1,0 +1,104 @@
+Imports System.Collections.Generic
+Imports System.Linq
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs a test's form work on an STA thread whose WinForms timer answers every message box, input
+''' box and file dialog that the program raises, so no test waits for a person.
+''' </summary>
+Friend Module UI
+    ' Button texts ("No") or input-box values, used in order; when empty a box gets Yes or OK.
+    Public Answers As New Queue(Of String)
+    ' "title|text" of every message box answered.
+    Public Seen As New List(Of String)
+    ' Typed into the next file dialog's name box before its Save or Open button is clicked.
+    Public SavePath As String
+    Private Failure As Exception
+
+    Public Sub Run(ByVal action As Action)
+        Answers.Clear() : Seen.Clear() : Failure = Nothing
+        Dim t As New Thread(Sub()
+                                Dim tm As New System.Windows.Forms.Timer() With {.Interval = 100}
+                                AddHandler tm.Tick, AddressOf Answer
+                                AddHandler Application.ThreadException, Sub(s, e) Failure = e.Exception
+                                tm.Start()
+                                Try
+                                    action()
+                                Catch ex As Exception
+                                    Failure = ex
+                                End Try
+                                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                                    f.Close()
+                                Next
+                                tm.Stop()
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        If Not t.Join(240000) Then
+            t.Abort()
+            Throw New TimeoutException("the forms did not finish")
+        End If
+        If Failure IsNot Nothing Then Throw New Exception("form work failed", Failure)
+    End Sub
+
+    Public Function Find(Of T As Form)() As T
+        Return Application.OpenForms.OfType(Of T)().LastOrDefault()
+    End Function
+
+    Public Function Message(ByVal title As String) As String
+        Return Seen.FirstOrDefault(Function(s) s.StartsWith(title & "|"))
+    End Function
+
+    Private Function Clicked(ByVal f As Form, ByVal ParamArray texts() As String) As Boolean
+        For Each tx In texts
+            For Each b In f.Controls.OfType(Of Button)()
+                If b.Text = tx Then b.PerformClick() : Return True
+            Next
+        Next
+        Return False
+    End Function
+
+    Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+            Dim kind = f.GetType().FullName
+            If kind.EndsWith("MessageBoxForm") Then
+                Dim fld = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                Seen.Add(f.Text & "|" & If(fld Is Nothing, "", CStr(fld.GetValue(f))))
+                If Answers.Count > 0 AndAlso Clicked(f, Answers.Peek()) Then
+                    Answers.Dequeue()
+                Else
+                    Clicked(f, "Yes", "OK")
+                End If
+            ElseIf kind.EndsWith("DialogForm") Then
+                Dim box = f.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                If SavePath IsNot Nothing And box IsNot Nothing Then box.Text = SavePath
+                SavePath = Nothing
+                Clicked(f, "Save", "Open")
+            ElseIf f.Modal Then
+                Dim tb = f.Controls.OfType(Of TextBox)().FirstOrDefault()
+                If tb IsNot Nothing And Answers.Count > 0 Then tb.Text = Answers.Dequeue()
+                Clicked(f, "OK")
+            End If
+        Next
+    End Sub
+
+    ' A fresh folder holding copies of the test data files.
+    Public Function WorkDir() As String
+        Dim d = Path.Combine(Path.GetTempPath(), "bvr" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Directory.CreateDirectory(d)
+        For Each f In Directory.GetFiles(Path.Combine(DataDir(), ""))
+            File.Copy(f, Path.Combine(d, Path.GetFileName(f)))
+        Next
+        Return d
+    End Function
+
+    Public Function DataDir() As String
+        Dim d = AppDomain.CurrentDomain.BaseDirectory
+        Do Until Directory.Exists(Path.Combine(d, "data"))
+            d = Path.GetDirectoryName(d.TrimEnd("/"c))
+        Loop
+        Return Path.Combine(d, "data")
+    End Function
+End Module
