@@ -8,7 +8,7 @@ Imports System.Linq
 Friend Module Analysis
     ' Force in X at node 2; for KAnal 0 a table of NvibTime + 1 rows, for KAnal 1 amplitude 10 at 2 Hz.
     Public Function MakeData(ByVal dir As String, ByVal kind As Integer, Optional ByVal struct As String = "frame.dat") As String
-        Dim fm = Path.Combine(dir, Path.GetFileNameWithoutExtension(struct) & kind & "VR.dat")
+        Dim dataFile = Path.Combine(dir, Path.GetFileNameWithoutExtension(struct) & kind & "VR.dat")
         Run(Sub()
                 Fbars = Path.Combine(dir, struct)
                 Dfile2InputU(Fbars)
@@ -32,27 +32,27 @@ Friend Module Analysis
                     ReDim DataFreq(1, 2)
                     DataFreq(1, 1) = 10
                 End If
-                DfileOutU(fm)
+                DfileOutU(dataFile)
             End Sub)
-        Return fm
+        Return dataFile
     End Function
 
-    ' Runs the menu's calculation (job 5) of fm into fm's name & ".rep".
-    Public Function Calculate(ByVal fm As String) As String
-        Dim fy = Path.ChangeExtension(fm, ".rep")
+    ' Runs the menu's calculation (job 5) of dataFile into dataFile's name & ".rep".
+    Public Function Calculate(ByVal dataFile As String) As String
+        Dim resultFile = Path.ChangeExtension(dataFile, ".rep")
         Run(Sub()
                 Dim menu As New BarsVRMenu
                 menu.Show()
-                menu.TextBox2.Text = fm
-                SavePath = fy
+                menu.TextBox2.Text = dataFile
+                SavePath = resultFile
                 menu.Button6.PerformClick()
             End Sub)
-        Return fy
+        Return resultFile
     End Function
 
     ' The value rows of every output step that follow a block marker, split at the commas.
-    Public Function Rows(ByVal fy As String, ByVal marker As String, ByVal count As Integer) As List(Of String())
-        Dim lines = File.ReadAllLines(fy)
+    Public Function Rows(ByVal resultFile As String, ByVal marker As String, ByVal count As Integer) As List(Of String())
+        Dim lines = File.ReadAllLines(resultFile)
         Dim res As New List(Of String())
         For i = 0 To lines.Length - 1
             If lines(i) = marker Then
@@ -65,7 +65,7 @@ Friend Module Analysis
     End Function
 
     ' Field 1 of the summary line that starts with label.
-    Public Function Summary(ByVal fy As String, ByVal label As String) As String()
-        Return File.ReadAllLines(fy).First(Function(l) l.StartsWith(label & ",")).Split(","c)
+    Public Function Summary(ByVal resultFile As String, ByVal label As String) As String()
+        Return File.ReadAllLines(resultFile).First(Function(l) l.StartsWith(label & ",")).Split(","c)
     End Function
 End Module

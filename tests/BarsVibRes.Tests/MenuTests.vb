@@ -51,12 +51,12 @@ Public Class MenuTests
     <Fact>
     Public Sub CalculatesGeneralResponse()
         Dim dir = WorkDir()
-        Dim fy = Calculate(MakeData(dir, 0))
+        Dim resultFile = Calculate(MakeData(dir, 0))
         Assert.Contains(Seen, Function(s) s.StartsWith("計算確認|計算が終了しました。"))
-        Dim steps = Rows(fy, "＜変位データ＞", 4)
+        Dim steps = Rows(resultFile, "＜変位データ＞", 4)
         Assert.Equal(11 * 4, steps.Count)
         Dim top = steps.OrderByDescending(Function(r) Math.Abs(CSng(r(2)))).First()
-        Dim line = Summary(fy, "δX")
+        Dim line = Summary(resultFile, "δX")
         Assert.Equal(CSng(top(2)), CSng(line(1)))
         Assert.Equal(CInt(top(1)), CInt(line(2)))
         Assert.Equal(CSng(top(0)), CSng(line(3)))
@@ -67,30 +67,30 @@ Public Class MenuTests
     <Fact>
     Public Sub CalculatesFrequencyResponse()
         Dim dir = WorkDir()
-        Dim fy = Calculate(MakeData(dir, 1))
+        Dim resultFile = Calculate(MakeData(dir, 1))
         Assert.Contains(Seen, Function(s) s.StartsWith("計算確認|計算が終了しました。"))
-        Dim steps = Rows(fy, "＜変位データ＞", 4)
+        Dim steps = Rows(resultFile, "＜変位データ＞", 4)
         Assert.Equal(37 * 4, steps.Count)
         Dim top = steps.Max(Function(r) Math.Abs(CSng(r(2))))
-        Assert.Equal(top, Math.Abs(CSng(Summary(fy, "δX")(1))))
+        Assert.Equal(top, Math.Abs(CSng(Summary(resultFile, "δX")(1))))
     End Sub
 
     ' A condition that is empty, not a number or not positive stops the calculation.
     <Fact>
     Public Sub RefusesBadCondition()
         Dim dir = WorkDir()
-        Dim fm = MakeData(dir, 0)
+        Dim dataFile = MakeData(dir, 0)
         For Each bad In {"", "abc", "0", "-1"}
             Run(Sub()
                     Dim menu As New BarsVRMenu
                     menu.Show()
-                    menu.TextBox2.Text = fm
+                    menu.TextBox2.Text = dataFile
                     menu.TextBox4.Text = bad
                     menu.Button6.PerformClick()
                     Assert.Null(Find(Of BarsVRCal3)())
                 End Sub)
             Assert.Equal({"データエラー|計算条件の入力が間違っています！"}, Seen)
         Next
-        Assert.False(File.Exists(Path.ChangeExtension(fm, ".rep")))
+        Assert.False(File.Exists(Path.ChangeExtension(dataFile, ".rep")))
     End Sub
 End Class

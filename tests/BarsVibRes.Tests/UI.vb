@@ -18,7 +18,7 @@ Friend Module UI
     Private Failure As Exception
 
     Public Sub Run(ByVal action As Action)
-        Answers.Clear() : Seen.Clear() : Failure = Nothing
+        Answers.Clear() : Seen.Clear() : Failure = Nothing : Pending = False
         Dim t As New Thread(Sub()
                                 Dim tm As New System.Windows.Forms.Timer() With {.Interval = 100}
                                 AddHandler tm.Tick, AddressOf Answer
@@ -51,37 +51,48 @@ Friend Module UI
         Return Seen.FirstOrDefault(Function(s) s.StartsWith(title & "|"))
     End Function
 
+    ' The click is posted, so that a box it raises in turn is answered by a later tick.
     Private Function Clicked(ByVal f As Form, ByVal ParamArray texts() As String) As Boolean
         For Each tx In texts
             For Each b In f.Controls.OfType(Of Button)()
-                If b.Text = tx Then b.PerformClick() : Return True
+                If b.Text = tx Then
+                    Pending = True
+                    f.BeginInvoke(Sub()
+                                      Pending = False
+                                      b.PerformClick()
+                                  End Sub)
+                    Return True
+                End If
             Next
         Next
         Return False
     End Function
+    Private Pending As Boolean
 
+    ' Answers the topmost modal window only: a box that a dialog raised comes before the dialog.
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-            Dim kind = f.GetType().FullName
-            If kind.EndsWith("MessageBoxForm") Then
-                Dim fld = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                Seen.Add(f.Text & "|" & If(fld Is Nothing, "", CStr(fld.GetValue(f))))
-                If Answers.Count > 0 AndAlso Clicked(f, Answers.Peek()) Then
-                    Answers.Dequeue()
-                Else
-                    Clicked(f, "Yes", "OK")
-                End If
-            ElseIf kind.EndsWith("DialogForm") Then
-                Dim box = f.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-                If SavePath IsNot Nothing And box IsNot Nothing Then box.Text = SavePath
-                SavePath = Nothing
-                Clicked(f, "Save", "Open")
-            ElseIf f.Modal Then
-                Dim tb = f.Controls.OfType(Of TextBox)().FirstOrDefault()
-                If tb IsNot Nothing And Answers.Count > 0 Then tb.Text = Answers.Dequeue()
-                Clicked(f, "OK")
+        If Pending Then Exit Sub
+        Dim f = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(w) w.Modal)
+        If f Is Nothing Then Exit Sub
+        Dim kind = f.GetType().FullName
+        If kind.EndsWith("MessageBoxForm") Then
+            Dim fld = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Seen.Add(f.Text & "|" & If(fld Is Nothing, "", CStr(fld.GetValue(f))))
+            If Answers.Count > 0 AndAlso Clicked(f, Answers.Peek()) Then
+                Answers.Dequeue()
+            Else
+                Clicked(f, "Yes", "OK")
             End If
-        Next
+        ElseIf kind.EndsWith("DialogForm") Then
+            Dim box = f.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+            If SavePath IsNot Nothing And box IsNot Nothing Then box.Text = SavePath
+            SavePath = Nothing
+            Clicked(f, "Save", "Open")
+        Else
+            Dim tb = f.Controls.OfType(Of TextBox)().FirstOrDefault()
+            If tb IsNot Nothing And Answers.Count > 0 Then tb.Text = Answers.Dequeue()
+            Clicked(f, "OK")
+        End If
     End Sub
 
     ' A fresh folder holding copies of the test data files.
