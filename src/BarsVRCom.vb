@@ -1483,9 +1483,9 @@ Module BarsVRCom
         '最近使った構造データファイルの整理
         Dim i, idel As Integer
         ' UFileA(0) holds the file just used, and slots 1..6 are the recent list, newest first. A
-        ' match in slots 2..6 is removed by shifting the slots above it down by one; otherwise
+        ' match in slots 1..6 is removed by shifting the slots above it down by one; otherwise
         ' every slot shifts and slot 6 drops. Example: [A,B,C,D,E,F] with D gives [D,A,B,C,E,F].
-        idel = 0 : i = 2
+        idel = 0 : i = 1
         Do
             If UFileA(i) = UFileA(0) Then
                 Dim kk As Integer
@@ -1507,7 +1507,7 @@ Module BarsVRCom
         '最近使ったデータファイルの整理
         Dim i, idel As Integer
         ' Same handling as UFileAddA, applied to UFileB.
-        idel = 0 : i = 2
+        idel = 0 : i = 1
         Do
             If UFileB(i) = UFileB(0) Then
                 Dim kk As Integer
