@@ -44,6 +44,7 @@ Friend Module Analysis
                 Dim menu As New BarsVRMenu
                 menu.Show()
                 menu.TextBox2.Text = dataFile
+                menu.TextBox5.Text = "50"
                 SavePath = resultFile
                 menu.Button6.PerformClick()
             End Sub)
