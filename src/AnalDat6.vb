@@ -17,6 +17,7 @@ Public Class AnalDat6
         End If
         nd = 3
         If Ntype = 1 Then nd = 2
+        If Ntype = 1 Then Label7.Text = Replace(Label7.Text, "、θ方向有無", "")
         rd1 = "タイトル：" & Title & Cr & "構造データファイル：" & Fbars & Cr
         rd1 = rd1 & "問題のタイプ" & Str(Ntype) & "   節点数" & Str(Npoint) & "   行列の次数" & Str(Norder) & Cr & "材料の密度："
         For i = 1 To Nmat

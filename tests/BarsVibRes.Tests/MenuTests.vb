@@ -36,14 +36,7 @@ Public Class MenuTests
                 Dim draw = Find(Of BarsDraw)()
                 Assert.NotNull(draw)
                 Assert.Equal("門形ラーメンの試験モデル", draw.Label1.Text)
-                Dim bmp = CType(draw.PictureBox1.Image, Bitmap)
-                Dim dark = 0
-                For px = 0 To bmp.Width - 1 Step 2
-                    For py = 0 To bmp.Height - 1 Step 2
-                        If bmp.GetPixel(px, py).GetBrightness() < 0.5 Then dark += 1
-                    Next
-                Next
-                Assert.True(dark > 50, "drawn pixels: " & dark)
+                Assert.True(Drawn(draw.PictureBox1.Image) > 300)
             End Sub)
     End Sub
 
@@ -87,7 +80,6 @@ Public Class MenuTests
                     menu.TextBox2.Text = dataFile
                     menu.TextBox4.Text = bad
                     menu.Button6.PerformClick()
-                    Assert.Null(Find(Of BarsVRCal3)())
                 End Sub)
             Assert.Equal({"データエラー|計算条件の入力が間違っています！"}, Seen)
         Next

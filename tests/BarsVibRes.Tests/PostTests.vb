@@ -24,17 +24,6 @@ Public Class PostTests
         Return Rows(ResultFile, marker, count).Where(Function(r) CSng(r(0)) = 0.5F).ToList()
     End Function
 
-    Private Shared Function Drawn(ByVal pic As Image) As Integer
-        Dim bmp = CType(pic, Bitmap)
-        Dim dark = 0
-        For px = 0 To bmp.Width - 1 Step 2
-            For py = 0 To bmp.Height - 1 Step 2
-                If bmp.GetPixel(px, py).GetBrightness() < 0.5 Then dark += 1
-            Next
-        Next
-        Return dark
-    End Function
-
     ' Job 6: displacement diagram at step 50 from the file's values; the maxima on request.
     <Fact>
     Public Sub DisplacementDiagram()

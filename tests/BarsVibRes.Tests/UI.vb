@@ -95,6 +95,18 @@ Friend Module UI
         End If
     End Sub
 
+    ' The number of dark pixels, every second one in each direction.
+    Public Function Drawn(ByVal pic As Image) As Integer
+        Dim bmp = CType(pic, Bitmap)
+        Dim dark = 0
+        For px = 0 To bmp.Width - 1 Step 2
+            For py = 0 To bmp.Height - 1 Step 2
+                If bmp.GetPixel(px, py).GetBrightness() < 0.5 Then dark += 1
+            Next
+        Next
+        Return dark
+    End Function
+
     ' A fresh folder holding copies of the test data files.
     Public Function WorkDir() As String
         Dim d = Path.Combine(Path.GetTempPath(), "bvr" & Guid.NewGuid().ToString("N").Substring(0, 8))
