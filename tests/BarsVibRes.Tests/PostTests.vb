@@ -8,13 +8,13 @@ Public Class PostTests
     Private ReadOnly DataFile As String = MakeData(Dir, 0)
     Private ReadOnly ResultFile As String = Calculate(DataFile)
 
-    Private Sub Post(ByVal task As Integer, Optional ByVal result As String = Nothing)
+    Private Sub Post(ByVal task As Integer, Optional ByVal result As String = Nothing, Optional ByVal data As String = Nothing)
         Dim menu As New BarsVRMenu
         menu.Show()
         menu.ComboBox3.SelectedIndex = task - 1
         menu.Button7.PerformClick()
         Dim post = Find(Of BarsVRPost)()
-        post.TextBox1.Text = DataFile
+        post.TextBox1.Text = If(data, DataFile)
         post.TextBox2.Text = If(result, ResultFile)
         post.Button1.PerformClick()
     End Sub
@@ -140,14 +140,7 @@ Public Class PostTests
         Dim freqFile = MakeData(Dir, 1)
         Dim freqResult = Calculate(freqFile)
         Run(Sub()
-                Dim menu As New BarsVRMenu
-                menu.Show()
-                menu.ComboBox3.SelectedIndex = 4
-                menu.Button7.PerformClick()
-                Dim post = Find(Of BarsVRPost)()
-                post.TextBox1.Text = freqFile
-                post.TextBox2.Text = freqResult
-                post.Button1.PerformClick()
+                Post(5, freqResult, freqFile)
                 Assert.Null(Find(Of BarsVRPosF)())
             End Sub)
         Assert.Equal("ファイルエラー|周波数応答のフーリエ変換には対応していません！", Seen(0))
