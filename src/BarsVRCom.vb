@@ -67,14 +67,14 @@ Module BarsVRCom
     End Sub
     ''' <summary>
     ''' Replaces ratio, a length divided by the structure size, with a display magnification that
-    ''' shows that length at about 5% of the size. ratio must be greater than zero.
+    ''' shows that length at about 5% of the size. A ratio of zero gives the magnification 1.
     ''' </summary>
     Public Sub AdjustRatio(ByRef ratio As Single)
         Dim itemp As Integer
         Dim ztemp, zz As Single
         zz = 0.05! / ratio
-        ' A length already above 5% of the size is shown at scale 1, never smaller.
-        If zz < 1.0# Then
+        ' A length already above 5% of the size, or a length of zero, is shown at scale 1.
+        If zz < 1.0# Or ratio = 0 Then
             ratio = 1.0#
             Exit Sub
         ElseIf zz < 10.0# Then

@@ -27,14 +27,16 @@ Public Class BarsVRPost
                 ndis = 8
         End Select
         ' The row count after each marker is fixed by Ntype: 7 or 8 here, and 9 or 15 in the
-        ' second block.
+        ' second block. The first block stops early at the second marker, as it does when the
+        ' result has fewer excitation rows than counted.
         For i = 1 To ndis
             rd1 = sr.ReadLine
+            If rd1 = "＜応力・軸力等の最大・最小値データ＞" Then Exit For
             CalcRes = CalcRes + Cr + rd1
         Next i
-        Do
+        Do Until rd1 = "＜応力・軸力等の最大・最小値データ＞"
             rd1 = sr.ReadLine
-        Loop Until rd1 = "＜応力・軸力等の最大・最小値データ＞"
+        Loop
         CalcRes = CalcRes + Cr + rd1
         Select Case Ntype
             Case 1

@@ -37,14 +37,15 @@ Friend Module Analysis
         Return dataFile
     End Function
 
-    ' Runs the menu's calculation (job 5) of dataFile into dataFile's name & ".rep".
-    Public Function Calculate(ByVal dataFile As String) As String
+    ' Runs the menu's calculation (job 5) of dataFile into dataFile's name & ".rep", the
+    ' excitation table's step being excitationStep times the time step (the menu's default is 1).
+    Public Function Calculate(ByVal dataFile As String, Optional ByVal excitationStep As String = "50") As String
         Dim resultFile = Path.ChangeExtension(dataFile, ".rep")
         Run(Sub()
                 Dim menu As New BarsVRMenu
                 menu.Show()
                 menu.TextBox2.Text = dataFile
-                menu.TextBox5.Text = "50"
+                menu.TextBox5.Text = excitationStep
                 SavePath = resultFile
                 menu.Button6.PerformClick()
             End Sub)

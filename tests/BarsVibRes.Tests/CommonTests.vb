@@ -56,6 +56,20 @@ Public Class CommonTests
         Assert.Equal(1.235F, small, 5)
     End Sub
 
+    ' AdjustRatio shows a displacement at about 5% of the structure; all displacements 0 (step 0)
+    ' give the magnification 1. Run on its own thread, so that a loop that never ends fails.
+    <Fact>
+    Public Sub DisplayMagnification()
+        Dim ratios As Single() = {0.0001, 0}
+        Dim t As New Threading.Thread(Sub()
+                                          AdjustRatio(ratios(0))
+                                          AdjustRatio(ratios(1))
+                                      End Sub) With {.IsBackground = True}
+        t.Start()
+        Assert.True(t.Join(10000), "AdjustRatio did not return")
+        Assert.Equal({500.0F, 1.0F}, ratios)
+    End Sub
+
     ' The recent-file list keeps the newest first, moves a file used again to the top without
     ' a second entry, and drops the oldest.
     <Fact>

@@ -158,7 +158,8 @@ Public Class PostTests
         Assert.Equal(CSng(Summary(ResultFile, "δX")(1)), CSng(Summary(copy, "δX")(1)), 3)
     End Sub
 
-    ' Job 12: the key values are shown and copied to the clipboard on Yes.
+    ' Job 12: the key values are shown and copied to the clipboard on Yes; also for a result
+    ' whose excitation ended before the first output step, so that it has no excitation rows.
     <Fact>
     Public Sub KeyValues()
         Dim copied As String = Nothing
@@ -168,6 +169,18 @@ Public Class PostTests
             End Sub)
         Assert.StartsWith("解析結果の主要値表示|門形ラーメンの試験モデル", Seen(0))
         Assert.Contains("全δ", Seen(0))
+        Assert.Equal(CalcRes, copied)
+        Dim shortData = MakeData(WorkDir(), 0)
+        Dim shortResult = Calculate(shortData, "1")
+        Assert.DoesNotContain(File.ReadAllLines(shortResult), Function(l) l.StartsWith("Ｆvx"))
+        Run(Sub()
+                Post(7, shortResult, shortData)
+                copied = Clipboard.GetText()
+            End Sub)
+        Dim shown = Seen(0).Split({vbCrLf}, StringSplitOptions.None)
+        Assert.Contains("＜応力・軸力等の最大・最小値データ＞", shown)
+        Assert.Equal(1, shown.Count(Function(l) l.StartsWith("全δ")))
+        Assert.Contains(shown, Function(l) l.StartsWith("軸σf max"))
         Assert.Equal(CalcRes, copied)
     End Sub
 
