@@ -1087,6 +1087,40 @@ Module BarsVRCom
         End If
     End Sub
     ''' <summary>
+    ''' The stress variable kv (1 to 7, as chosen in BarsVRPos5) of one element end, from the
+    ''' values pre(1..) of its row in the stress block.
+    ''' </summary>
+    Public Function StressValue(ByVal kv As Integer, ByVal pre() As Single) As Single
+        Dim av As Single
+        Select Case kv
+            Case 1, 2
+                av = pre(1)
+            ' The max and min cases compare signed values, as Label3 notes. With pre(5)=12
+            ' and pre(6)=-30, case 3 gives 12 and case 4 gives -30.
+            Case 3
+                av = pre(5)
+                If pre(6) > av Then av = pre(6)
+            Case 4
+                av = pre(5)
+                If pre(6) < av Then av = pre(6)
+            Case 5
+                av = pre(7)
+                If pre(8) > av Then av = pre(8)
+            Case 6
+                av = pre(7)
+                If pre(8) < av Then av = pre(8)
+            ' τ is written as an absolute value. With Ntype 1 only four columns are read,
+            ' so it comes from pre(4) instead of pre(9).
+            Case 7
+                If Ntype = 1 Then
+                    av = Math.Abs(pre(4))
+                Else
+                    av = Math.Abs(pre(9))
+                End If
+        End Select
+        StressValue = av
+    End Function
+    ''' <summary>
     ''' Reads every output step of Fy into tval(1..n), the time (the angle for KAnal = 1), and
     ''' gval(1..n, ...), the variable KvalueG of each node or element KPgraph(1..NPgraph), and
     ''' returns n. KindGraph 1 takes δX, δY, θ (KvalueG 1 to 3) from the displacement block; a
@@ -1131,20 +1165,7 @@ Module BarsVRCom
                         For m = 1 To kelem
                             pre(m) = CSng(cdata(m + 2))
                         Next m
-                        Select Case KvalueG
-                            Case 3
-                                av = Math.Max(pre(5), pre(6))
-                            Case 4
-                                av = Math.Min(pre(5), pre(6))
-                            Case 5
-                                av = Math.Max(pre(7), pre(8))
-                            Case 6
-                                av = Math.Min(pre(7), pre(8))
-                            Case 7
-                                av = Math.Abs(pre(kelem))
-                            Case Else
-                                av = pre(1)
-                        End Select
+                        av = StressValue(KvalueG, pre)
                         For j = 1 To NPgraph
                             If KPgraph(j) = CInt(cdata(1)) Then row(2 * j - 1 + (i - 1) Mod 2) = av
                         Next j

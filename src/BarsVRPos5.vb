@@ -160,32 +160,7 @@ Public Class BarsVRPos5
                     pre(m) = CType(cdata(m + 2), Single)
                 Next
                 '
-                Select Case Kvalue
-                    Case 1, 2
-                        av = pre(1)
-                    ' The max and min cases compare signed values, as Label3 notes. With pre(5)=12
-                    ' and pre(6)=-30, case 3 gives 12 and case 4 gives -30.
-                    Case 3
-                        av = pre(5)
-                        If pre(6) > av Then av = pre(6)
-                    Case 4
-                        av = pre(5)
-                        If pre(6) < av Then av = pre(6)
-                    Case 5
-                        av = pre(7)
-                        If pre(8) > av Then av = pre(8)
-                    Case 6
-                        av = pre(7)
-                        If pre(8) < av Then av = pre(8)
-                    ' τ is written as an absolute value. With Ntype 1 only four columns are read,
-                    ' so it comes from pre(4) instead of pre(9).
-                    Case 7
-                        If Ntype = 1 Then
-                            av = Abs(pre(4))
-                        Else
-                            av = Abs(pre(9))
-                        End If
-                End Select
+                av = StressValue(Kvalue, pre)
                 '
                 aa = Str(i) + ",  " + Str(kinp) + ",  " + Str(av)
                 fq.WriteLine(aa)
