@@ -997,8 +997,9 @@ Public Class BarsVRCal3
                             End If
                         Next ii
                         ' Cross terms between the two nodes enter with the opposite sign and are
-                        ' stored in whichever of the two equations is the later column.
-                        For ii = kx To 2
+                        ' stored in whichever of the two equations is the later column. The cross
+                        ' block is not symmetric in itself, so all four of its entries are added.
+                        For ii = 1 To 2
                             kk = atbase(ii)
                             If kk > 0 Then
                                 cb = bt * cos1(ii)
@@ -1392,7 +1393,8 @@ Public Class BarsVRCal3
     ''' angle c1. Slot 0 is axial stress, 1 axial force and 2 shear force. Slot 3 is the moment, or
     ''' for Ntype = 1 the shear stress with a maximum only. Slots 4 and 5 hold the two bending
     ''' stresses, 6 and 7 the two combined stresses, and 8 the shear stress, maximum only. ic = 0
-    ''' means nothing is recorded yet; that first call seeds the slots from this end.
+    ''' means nothing is recorded yet; that first call seeds the slots from this end. ic = 2 means
+    ''' the first end had no moment, so slots 3 to 5 are seeded at the first end that has one.
     ''' </summary>
     Private Sub FMaxMin(ByRef ic As Integer, ByVal ie As Integer, ByVal ii As Integer, ByVal jj As Integer,
                         ByVal c1 As Single, ByVal zbuf() As Single)
@@ -1537,8 +1539,8 @@ Public Class BarsVRCal3
                                 Else
                                     zz = zbuf(i - 3)
                                 End If
-                                KEfmax(i) = 1
-                                KEfmin(i) = 1
+                                KEfmax(i) = ie
+                                KEfmin(i) = ie
                                 KPfmax(i) = ii
                                 KPfmin(i) = ii
                                 Zfmax(i) = zz
@@ -1546,7 +1548,7 @@ Public Class BarsVRCal3
                                 Tfmax(i) = c1
                                 Tfmin(i) = c1
                             Next i
-                            ic = 2
+                            ic = 1
                         End If
                     End If
                     For i = 6 To 7
@@ -2912,8 +2914,9 @@ Public Class BarsVRCal3
         Call TimConv(tima, t1)
         buf = "残り " & tima
         g1.Clear(Color.White)
-        g1.DrawString(buf, New Font("ＭＳ ゴシック", 9), Brushes.Black, 1, 1)
-        g1.Dispose()
+        Dim fnt As New Font("ＭＳ ゴシック", 9)
+        g1.DrawString(buf, fnt, Brushes.Black, 1, 1)
+        g1.Dispose() : fnt.Dispose()
 
     End Sub
 
@@ -3481,7 +3484,7 @@ Public Class BarsVRCal3
                 nrc = 0
             End If
         Next j
-        g1.Dispose()
+        g1.Dispose() : fnt.Dispose() : brs.Dispose()
     End Sub
 
     ''' <summary>
@@ -3527,6 +3530,8 @@ Public Class BarsVRCal3
             If Tk(k) <= 0 Then                                           ''ソルバー２でピボットが負値になったとき
                 buf1 = "ｿﾙﾊﾞｰ2でﾋﾟﾎﾞｯﾄが0以下になりました！"
                 MsgBox(buf1, , "計算エラー")
+                ' The result written so far is kept.
+                If SwK IsNot Nothing Then SwK.Close()
                 End                                         ''実行中止2008.2.5追加
             End If
             TfD(j) = TfD(j) / Tk(k)
@@ -3548,7 +3553,7 @@ Public Class BarsVRCal3
             Next kj
             TfD(j) = TfD(j) - cbuf
         Next j
-        g1.Dispose()
+        g1.Dispose() : fnt.Dispose() : brs.Dispose()
     End Sub
 
 
@@ -3567,7 +3572,11 @@ Public Class BarsVRCal3
 
         For k = 1 To Nspring
             If KPspring(k, 2) = 0 Then      ''節点を１つ与えることで与えられるバネの場合
-                k1 = Ndim * (Kcomp(KPspring(k, 1)) - 1)
+                If Ntype < 3 Then
+                    k1 = Ndim * (Kcomp(KPspring(k, 1)) - 1)
+                Else                        ''Ntype=3のとき
+                    k1 = Lr(KPspring(k, 1)) - 1
+                End If
                 For i = 1 To 2
                     k1 = k1 + 1
                     k3 = Idiag(k1)
@@ -3855,7 +3864,7 @@ Public Class BarsVRCal3
 
 
     ''' <summary>
-    ''' Ntype = 3 form. Kinds 3 and 4 split the transverse part 3/8 and 5/8, with E1 = -q·L²/8.
+    ''' Ntype = 3 form. Kinds 3 and 4 split the transverse part 3/8 and 5/8, with E1 = -q·cosφ·L²/8.
     ''' Other kinds halve it, with E1 = sp(1)·L/6. The axial part is always halved.
     ''' </summary>
     Private Sub WeightLoad2()                        ''重量による反力'2007.9.28/8
@@ -3888,11 +3897,11 @@ Public Class BarsVRCal3
                     Case 3
                         sp(1) = -3 * h3u * cph * rle / 8
                         sp(2) = -5 * h3u * cph * rle / 8
-                        E1 = -h3u * rle * rle / 8
+                        E1 = -h3u * cph * rle * rle / 8
                     Case 4
                         sp(1) = -5 * h3u * cph * rle / 8
                         sp(2) = -3 * h3u * cph * rle / 8
-                        E1 = -h3u * rle * rle / 8
+                        E1 = -h3u * cph * rle * rle / 8
                     Case Else
                         sp(1) = -0.5 * h3u * cph * rle         ''[Fv]xmax方向
                         sp(2) = sp(1)
@@ -4173,11 +4182,13 @@ Public Class BarsVRCal3
                     Next
                     Call LoadVibNew(kst, kx)                        ''次の時間繰返しの作用外力Pui(knuminptr)
                 End If
+                ' Skipped once kst reaches -2, after the excitation has ended.
+                If kst > -2 Then Call LoadVibSet(kst, KindLvib, j, NstepF)  ''振動外力の再設定
+                ' The initial acceleration is solved from the first row's loads, which
+                ' LoadVibSet has just written into TfD.
                 If (j = 0) And (KindLvib = 0) Then
                     Call AccelInit(mb)                              ''初期加速度の設定2
                 End If
-                ' Skipped once kst reaches -2, after the excitation has ended.
-                If kst > -2 Then Call LoadVibSet(kst, KindLvib, j, NstepF)  ''振動外力の再設定
                 If j > 0 Then                                       ''１ステップ以降の場合------
                     Call AccelCalc(mb)                              ''加速度の計算Pui(knumptr)
                     Call DispCalc()                                 ''速度及び変位の計算

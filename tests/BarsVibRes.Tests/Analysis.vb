@@ -6,8 +6,9 @@ Imports System.Linq
 ''' BarsVRCal3a (its save question answered No), then one excitation, written by DfileOutU.
 ''' </summary>
 Friend Module Analysis
-    ' Force in X at node 2; for KAnal 0 a table of NvibTime + 1 rows, for KAnal 1 amplitude 10 at 2 Hz.
-    Public Function MakeData(ByVal dir As String, ByVal kind As Integer, Optional ByVal struct As String = "frame.dat") As String
+    ' Force in X at node 2; for KAnal 0 a table of NvibTime + 1 rows (0, 10, 0 unless given), for
+    ' KAnal 1 amplitude 10 at 2 Hz.
+    Public Function MakeData(ByVal dir As String, ByVal kind As Integer, Optional ByVal struct As String = "frame.dat", Optional ByVal table As Single() = Nothing) As String
         Dim dataFile = Path.Combine(dir, Path.GetFileNameWithoutExtension(struct) & kind & "VR.dat")
         Run(Sub()
                 Fbars = Path.Combine(dir, struct)
@@ -26,7 +27,8 @@ Friend Module Analysis
                 If kind = 0 Then
                     NvibTime = 2
                     ReDim FLvibTime(2, 1)
-                    FLvibTime(1, 1) = 10
+                    table = If(table, {0, 10, 0})
+                    For i = 0 To 2 : FLvibTime(i, 1) = table(i) : Next
                 Else
                     FreqLVib = 2
                     ReDim DataFreq(1, 2)
@@ -38,14 +40,17 @@ Friend Module Analysis
     End Function
 
     ' Runs the menu's calculation (job 5) of dataFile into dataFile's name & ".rep", the
-    ' excitation table's step being excitationStep times the time step (the menu's default is 1).
-    Public Function Calculate(ByVal dataFile As String, Optional ByVal excitationStep As String = "50") As String
+    ' excitation table's step being excitationStep times the time step (the menu's default is 1),
+    ' the output every outputStep steps, with static loads when asked.
+    Public Function Calculate(ByVal dataFile As String, Optional ByVal excitationStep As String = "50", Optional ByVal outputStep As String = "10", Optional ByVal staticLoads As Boolean = False) As String
         Dim resultFile = Path.ChangeExtension(dataFile, ".rep")
         Run(Sub()
                 Dim menu As New BarsVRMenu
                 menu.Show()
                 menu.TextBox2.Text = dataFile
                 menu.TextBox5.Text = excitationStep
+                menu.TextBox6.Text = outputStep
+                menu.CheckBox1.Checked = staticLoads
                 SavePath = resultFile
                 menu.Button6.PerformClick()
             End Sub)
