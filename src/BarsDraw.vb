@@ -2,7 +2,7 @@ Public Class BarsDraw
     Private PicImage As Bitmap ' PictureBox上の描画イメージ（実体）
     Private InitFlag, KdispBound, KdispENum, KdispEP1, KdispLoad As Integer
     Private KdispMNum, KdispPNum, KdispSpring, KmouseDrag, Nstore As Integer
-    Private DrawRatio, Xm0, Ym0, Xm1, Ym1, Xmb, Ymb, Xmove, Ymove As Single
+    Private DrawRatio, Xm0, Ym0, Xm1, Ym1, Xmb, Ymb, Xms, Yms, Xmove, Ymove As Single
     Private XYfocus As Rectangle
     Private KdispBStore(8), KdispEP1Store(8), KdispEStore(8), KdispLStore(8) As Integer
     Private KdispMStore(8), KdispPStore(8), KdispSpStore(8), KdrawStore(,) As Integer
@@ -294,6 +294,7 @@ Public Class BarsDraw
         KdispMStore(Nstore) = KdispMNum : KmouseEStore(Nstore) = KmouseElem
         KsizeStore(Nstore) = KnumSize : KdispBStore(Nstore) = KdispBound
         KdispLStore(Nstore) = KdispLoad : KdispSpStore(Nstore) = KdispSpring
+        kfn.Dispose() : kfm.Dispose() : kfg.Dispose() : br1.Dispose() : br2.Dispose() : pen1.Dispose()
         Application.DoEvents()
     End Sub
 
@@ -427,15 +428,18 @@ Public Class BarsDraw
             Case MouseButtons.Left
                 If (e.X > 0) And (e.Y > 0) Then
                     If (e.X < PictureBox1.Width) And (e.Y < PictureBox1.Height) Then
-                        Xmb = e.X : Ymb = e.Y
-                        Xmouse(1) = Xmb : Ymouse(1) = Ymb
+                        ' Xms and Yms keep the press point, the fixed corner of the frame. A
+                        ' click without a drag gives a frame of no size.
+                        Xmb = e.X : Ymb = e.Y : Xms = Xmb : Yms = Ymb
+                        Xmouse(1) = Xmb : Ymouse(1) = Ymb : Xmouse(2) = Xmb : Ymouse(2) = Ymb
                         KmouseDrag = 1
                     End If
                 End If
             Case MouseButtons.Middle
                 If (e.X > 0) And (e.Y > 0) Then
                     If (e.X < PictureBox1.Width) And (e.Y < PictureBox1.Height) Then
-                        Xm0 = e.X : Ym0 = e.Y
+                        ' A press without a move commits no pan on release.
+                        Xm0 = e.X : Ym0 = e.Y : Xm1 = Xm0 : Ym1 = Ym0
                     End If
                 End If
             Case MouseButtons.Right
@@ -467,6 +471,7 @@ Public Class BarsDraw
                         ' corners before they change.
                         If KmouseDrag > 1 Then DrawFocusRect2() : KmouseDrag = 1
                         Xmb = e.X : Ymb = e.Y : Xmouse(2) = Xmb : Ymouse(2) = Ymb
+                        Xmouse(1) = Xms : Ymouse(1) = Yms
                         If Xmouse(1) > Xmouse(2) Then k = Xmouse(1) : Xmouse(1) = Xmouse(2) : Xmouse(2) = k
                         If Ymouse(1) > Ymouse(2) Then k = Ymouse(1) : Ymouse(1) = Ymouse(2) : Ymouse(2) = k
                         XYfocus.X = Xmouse(1) : XYfocus.Y = Ymouse(1) : XYfocus.Width = Xmouse(2) - Xmouse(1) : XYfocus.Height = Ymouse(2) - Ymouse(1)

@@ -444,7 +444,7 @@ ByVal b1 As Single)
 
         ret.Clear(Color.White)
         ret.DrawString(tima, myFont, Brushes.Black, 1, 1)
-        ret.Dispose()
+        ret.Dispose() : myFont.Dispose()
     End Sub
     Private Sub Store()
 
@@ -664,6 +664,7 @@ ByVal e As System.EventArgs) Handles MyBase.Load
             form2.Show()
         End If
 
+        ret.Dispose() : myFont.Dispose() : myBrush.Dispose()
         Me.Close()
 
     End Sub

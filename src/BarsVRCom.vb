@@ -237,8 +237,12 @@ Module BarsVRCom
         inputfile = New System.IO.StreamReader(fxx)
         If kstepx < 0 Then
             'KAnal = 0:時間領域問題
+            ' Without the parameter header the end of the file is reached and kh stays 0.
+            Dim rd As String
             Do
-            Loop Until inputfile.ReadLine() = "＜パラメーター条件＞"
+                rd = inputfile.ReadLine()
+                If rd Is Nothing Then inputfile.Close() : Exit Sub
+            Loop Until rd = "＜パラメーター条件＞"
             kh = 1
             If KAnal = 0 Then
                 'TimeMax:最大時刻, DTime:時間間隔, NstepF:周期内等分割数, Nstep:荷重評価時間点数
@@ -1079,8 +1083,10 @@ Module BarsVRCom
     Public Sub FileName(ByVal fxx As String, ByRef fxb As String)
         Dim iexpoint As Integer
         'fxx:フルパスファイル名, fxb:拡張子を除いたファイル名
-        iexpoint = InStr(fxx, ".")
-        If iexpoint > 0 Then
+        ' The last dot counts, and only after the last folder separator, so "C:\v1.2\frame.dat"
+        ' gives "C:\v1.2\frame".
+        iexpoint = InStrRev(fxx, ".")
+        If iexpoint > InStrRev(fxx, "\") And iexpoint > InStrRev(fxx, "/") Then
             fxb = Left(fxx, iexpoint - 1)
         Else
             fxb = fxx
@@ -1148,7 +1154,7 @@ Module BarsVRCom
                 Dim row(nc) As Single
                 If KindGraph = 1 Then
                     Do
-                    Loop Until sr.ReadLine() = "＜変位データ＞"
+                    Loop Until sr.EndOfStream OrElse sr.ReadLine() = "＜変位データ＞"
                     sr.ReadLine()
                     For i = 1 To Npoint
                         cdata = sr.ReadLine().Split(","c)
@@ -1158,7 +1164,7 @@ Module BarsVRCom
                     Next i
                 Else
                     Do
-                    Loop Until sr.ReadLine() = "＊＊ 応力・軸力等の出力 ＊＊"
+                    Loop Until sr.EndOfStream OrElse sr.ReadLine() = "＊＊ 応力・軸力等の出力 ＊＊"
                     sr.ReadLine()
                     For i = 1 To 2 * Nelem
                         cdata = sr.ReadLine().Split(","c)
@@ -1388,11 +1394,12 @@ Module BarsVRCom
     ''' <summary>
     ''' Skips to the end of the displacement block: one line, Npoint lines, three lines, two lines
     ''' per element, three lines, then Npoint lines. Npoint and Nelem must match the file.
-    ''' ResFileScan walks the same layout by file number.
+    ''' ResFileScan walks the same layout by file number. Without the displacement header it
+    ''' stops at the end of the file, where the caller's next read fails.
     ''' </summary>
     Public Sub ResFileScanU(ByVal sr As System.IO.StreamReader)
         Do
-        Loop Until sr.ReadLine() = "＜変位データ＞"
+        Loop Until sr.EndOfStream OrElse sr.ReadLine() = "＜変位データ＞"
         sr.ReadLine()
         Dim i As Integer
         For i = 1 To Npoint

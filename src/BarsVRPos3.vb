@@ -9,7 +9,7 @@ Public Class BarsVRPos3
     Dim InitFlag, KdispENum, KdispPNum, KmouseDrag As Integer
     Dim KstressDisp, Nstore As Integer
     Dim DispFactor, DrawRatio, Xm0, Ym0, Xm1, Ym1 As Single
-    Dim Xmb, Ymb, Xmove, Ymove As Single
+    Dim Xmb, Ymb, Xms, Yms, Xmove, Ymove As Single
     Dim XYfocus As Rectangle
     ''' <summary>
     ''' History of views, indexed 0 to 8 by Nstore.
@@ -331,6 +331,7 @@ Public Class BarsVRPos3
 
             Next ib
         End If
+        myPen.Dispose() : myFont.Dispose() : myBlush.Dispose() : mybrush2.Dispose()
         Application.DoEvents()
     End Sub
 
@@ -605,6 +606,7 @@ Public Class BarsVRPos3
                 End If
             End If
         Next k
+        fontp.Dispose() : fontb.Dispose() : myBrush.Dispose()
     End Sub
 
     Private Sub PictureBox1_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
@@ -613,8 +615,14 @@ Public Class BarsVRPos3
             If e.X > 0 And e.Y > 0 AndAlso e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
                 Xmb = CType(e.X, Single)
                 Ymb = CType(e.Y, Single)
+                ' Xms and Yms keep the press point, the fixed corner of the frame. A click
+                ' without a drag gives a frame of no size.
+                Xms = Xmb
+                Yms = Ymb
                 Xmouse(1) = Xmb
                 Ymouse(1) = Ymb
+                Xmouse(2) = Xmb
+                Ymouse(2) = Ymb
                 KmouseDrag = 1
 
             End If
@@ -622,6 +630,9 @@ Public Class BarsVRPos3
             If e.X > 0 And e.Y > 0 AndAlso e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
                 Xm0 = CType(e.X, Single)
                 Ym0 = CType(e.Y, Single)
+                ' A press without a move commits no pan on release.
+                Xm1 = Xm0
+                Ym1 = Ym0
             End If
         End If
 
@@ -646,6 +657,8 @@ Public Class BarsVRPos3
                     End If
                     Xmb = CType(e.X, Single)
                     Ymb = CType(e.Y, Single)
+                    Xmouse(1) = Xms
+                    Ymouse(1) = Yms
                     Xmouse(2) = Xmb
                     Ymouse(2) = Ymb
                     If Xmouse(1) > Xmouse(2) Then

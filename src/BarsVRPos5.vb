@@ -15,8 +15,10 @@ Public Class BarsVRPos5
         '
         If KAnal = 0 Then
             ' Progress is counted in result blocks: the skipped blocks plus the chosen one. With
-            ' Kstep 40 and Nstep 10, k is 5 and each skipped block moves the bar 20%.
-            k = Kstep / Nstep + 1
+            ' Kstep 40 and Nstep 10, k is 5 and each skipped block moves the bar 20%. The last
+            ' step need not be a multiple of Nstep: Kstep 100 and Nstep 30 give k = 5 (0, 30,
+            ' 60, 90 and 100).
+            k = Ceiling(Kstep / Nstep) + 1
             Do
                 ' ReadLine gives Nothing at end of file, so if no header matches Kstep this line
                 ' throws instead of leaving the loop.
@@ -54,7 +56,7 @@ Public Class BarsVRPos5
         End If
         '
         Do
-        Loop Until fl.ReadLine = "＜変位データ＞"
+        Loop Until fl.EndOfStream OrElse fl.ReadLine = "＜変位データ＞"
         ' Skips the column heading under the displacement marker.
         fl.ReadLine()
         '
@@ -103,7 +105,7 @@ Public Class BarsVRPos5
         fq.WriteLine(aa)
         '
         If KAnal = 0 Then
-            k = Kstep / Nstep + 1
+            k = Ceiling(Kstep / Nstep) + 1
             Do
                 aa = fl.ReadLine
                 cdata = aa.Split(",")
@@ -137,7 +139,7 @@ Public Class BarsVRPos5
         '
         Do
             aa = fl.ReadLine
-        Loop Until aa = "＜変位データ＞"
+        Loop Until aa Is Nothing OrElse aa = "＜変位データ＞"
         ' Skips the heading and all Npoint displacement lines. The stress marker is searched for
         ' only after them.
         aa = fl.ReadLine

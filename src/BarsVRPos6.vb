@@ -19,7 +19,7 @@ Public Class BarsVRPos6
     Dim Nstore As Integer
     Dim DrawRatio As Single
     Dim Xm0, Ym0, Xm1, Ym1 As Single   'ドラッグ用（中ボタン）
-    Dim Xmb, Ymb, Xmove, Ymove As Single   'ドラッグ用（左ボタン）
+    Dim Xmb, Ymb, Xms, Yms, Xmove, Ymove As Single   'ドラッグ用（左ボタン）
     Dim XYfocus As Rectangle
     ''' <summary>
     ''' History of views. Indices 0..8 give nine slots, and Nstore points at the slot for the
@@ -126,6 +126,10 @@ Public Class BarsVRPos6
         Dim xa, ya As Single
         Dim xx(2), yy(2) As Single
         Dim px, qx As Single
+        ' Val gives 0 for empty or non-numeric text, so a size below 1 falls back to 8.
+        If KnumSize < 1 Then KnumSize = 8
+        ' Bold element numbers are 1.2 times the node-number size, rounded. Size 8 gives 10.
+        KnumSb = CInt(1.2 * KnumSize + 0.5)
         Dim p As New System.Drawing.Pen(Color.Blue)
         Dim fn12s As New Font("ＭＳ ゴシック", KnumSize)
         Dim fn12b As New Font("ＭＳ ゴシック", KnumSb, FontStyle.Bold)
@@ -158,7 +162,7 @@ Public Class BarsVRPos6
                 gr.DrawString(LTrim(k), fn12b, sb, px, qx)  '要素番号
             End If
         Next k
-        p.Dispose()
+        p.Dispose() : fn12s.Dispose() : fn12b.Dispose() : sb.Dispose()
         Application.DoEvents()
         '
     End Sub
@@ -199,8 +203,7 @@ Public Class BarsVRPos6
         Call DrawScale(Kaxis, dpix, dpiy, mrange, nrange,
                XaxisMin, XaxisMax, YaxisMin, YaxisMax)
 
-        ' The structure is drawn first so the blue deformed lines lie on top. This also sets
-        ' KnumSb, which DispDraw uses for its bold font.
+        ' The structure is drawn first so the blue deformed lines lie on top.
         If Kstruct > 0 Then Call InitialDraw(gr, Kaxis, KE1, KE2)   '構造図表示
         Call DispDraw(gr, Kaxis, KE1, KE2, dxb, dyb)
         '
@@ -277,9 +280,11 @@ Public Class BarsVRPos6
         For k = 1 To Nelem
             KdrawElem(k) = 1
         Next k
-        ' Moves to a new history slot so the previous view can be recalled.
+        ' Moves to a new history slot so the previous view can be recalled. The node label goes,
+        ' because DrawExecute writes the slot only when KmousePoint is 0.
         Nstore = Nstore + 1
         InitFlag = 0
+        KmousePoint = 0
         Call InitDrawExe()
         '
     End Sub
@@ -313,6 +318,7 @@ Public Class BarsVRPos6
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         '再描画
         Nstore = Nstore + 1
+        KmousePoint = 0
         Call InitDrawExe()
 
     End Sub
@@ -462,10 +468,6 @@ Public Class BarsVRPos6
         Dim xa, ya As Single
         Dim xx(2), yy(2) As Single
 
-        ' Val gives 0 for empty or non-numeric text, so a size below 1 falls back to 8.
-        If KnumSize < 1 Then KnumSize = 8
-        ' Bold element numbers are 1.2 times the node-number size, rounded. Size 8 gives 10.
-        KnumSb = CInt(1.2 * KnumSize + 0.5)
         For k = k1 To k2
             If KdrawElem(k) <= 0 Then Continue For
             For klast = 1 To 2
@@ -550,9 +552,13 @@ Public Class BarsVRPos6
             Case MouseButtons.Left
                 '*** 画像拡大のためのフォーカスボックスの表示
                 If (e.X > 0 And e.Y > 0) And (e.X < PictureBox1.Width And e.Y < PictureBox1.Height) Then
-                    Xmb = e.X : Ymb = e.Y
+                    ' Xms and Yms keep the press point, the fixed corner of the frame. A click
+                    ' without a drag gives a frame of no size.
+                    Xmb = e.X : Ymb = e.Y : Xms = Xmb : Yms = Ymb
                     Xmouse(1) = Xmb
                     Ymouse(1) = Ymb
+                    Xmouse(2) = Xmb
+                    Ymouse(2) = Ymb
                     KmouseDrag = 1
                 End If
                 Exit Sub
@@ -561,7 +567,8 @@ Public Class BarsVRPos6
                 'マウス中ボタン
                 If (e.X > 0 And e.Y > 0) And (e.X < PictureBox1.Width And e.Y < PictureBox1.Height) Then
                     '*** マウス位置から描画領域基準への座標変換
-                    Xm0 = e.X : Ym0 = e.Y
+                    ' A press without a move commits no pan on release.
+                    Xm0 = e.X : Ym0 = e.Y : Xm1 = Xm0 : Ym1 = Ym0
                 End If
                 Exit Sub
             Case MouseButtons.Right
@@ -605,6 +612,8 @@ Public Class BarsVRPos6
                         KmouseDrag = 1
                     End If
                     Xmb = e.X : Ymb = e.Y
+                    Xmouse(1) = Xms
+                    Ymouse(1) = Yms
                     Xmouse(2) = Xmb
                     Ymouse(2) = Ymb
                     ' * 座標の逆順位置関係の修正
@@ -700,6 +709,7 @@ Public Class BarsVRPos6
                 Nstore = Nstore + 1
                 KmouseDrag = 0
                 InitFlag = 0
+                KmousePoint = 0
                 PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)    '画像
                 Call InitDrawExe()
             End If

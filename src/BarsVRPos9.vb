@@ -16,6 +16,7 @@ Public Class BarsVRPos9
     Private LineWidth As Integer   '線幅（画面表示用）
     Private TimeWait As Single    'データ表示時間間隔（秒）
     Private Xmb, Ymb As Single   '前マウス座標
+    Private Xms, Yms As Single   'ドラッグ開始のマウス座標
     Private XYfocus As Rectangle  'マウスドラッグで選択される画面位置
 
     '***結果ファイルの前計算1
@@ -64,7 +65,7 @@ Public Class BarsVRPos9
 
                 '***変位データ
                 Do
-                Loop Until sr.ReadLine = "＜変位データ＞"
+                Loop Until sr.EndOfStream OrElse sr.ReadLine = "＜変位データ＞"
                 '○(注)----項目名----
                 Call sr.ReadLine()
                 For j = 1 To Npoint
@@ -164,7 +165,7 @@ Public Class BarsVRPos9
 
         '***変位データ
         Do
-        Loop Until sr.ReadLine = "＜変位データ＞"
+        Loop Until sr.EndOfStream OrElse sr.ReadLine = "＜変位データ＞"
         '○(注)----項目名----
         Call sr.ReadLine()
         For j = 1 To Npoint
@@ -217,7 +218,7 @@ Public Class BarsVRPos9
 
                 '***変位データ
                 Do
-                Loop Until sr.ReadLine = "＜変位データ＞"
+                Loop Until sr.EndOfStream OrElse sr.ReadLine = "＜変位データ＞"
                 '○(注)----項目名----
                 Call sr.ReadLine()
                 For j = 1 To Npoint
@@ -373,6 +374,8 @@ Public Class BarsVRPos9
 
         'テキストの表示
         gr.DrawString(st, bfont, sbrush, 10, 10)
+        bfont.Dispose()
+        sbrush.Dispose()
 
         Application.DoEvents()
     End Sub
@@ -424,8 +427,11 @@ Public Class BarsVRPos9
 
                 '時間との軸表示のためのPicImageの設定
 
+                ' The previous step's bitmap is released once the picture box shows the new one.
+                Dim oldImage As Image = PictureBox1.Image
                 PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
                 PictureBox1.Image = PicImage
+                If oldImage IsNot Nothing Then oldImage.Dispose()
 
 
                 '***１ステップデータの作画
@@ -569,15 +575,18 @@ Public Class BarsVRPos9
                 '節点番号の読み飛ばし
                 Call CfileInput1U(sr)
 
+                '*****軸座標系の設定
+                Call AxisSet(Tdisp)
+
                 '*** (1)--- 画面表示
                 gpic.Clear(Color.White)
                 Call DrawExecute2(gpic)
                 ' Fentry counts the frames already saved, so the first frame gets the plain name
                 ' and later ones get numbered suffixes. Saving stops as soon as SfileName reports
-                ' too many frames.
+                ' too many frames, and the file and the stop button are set back as at the end.
                 Call SfileName(Fb, Fxb, kh, Fentry)
                 If kh < 0 Then
-                    Exit Sub
+                    Exit For
                 Else
                     Fx = Fxb
                     Pic.Save(Fx, System.Drawing.Imaging.ImageFormat.Jpeg) 'ビットマップファイル出力
@@ -701,6 +710,7 @@ Public Class BarsVRPos9
                 gr.DrawLine(Pbf, px(1), py(1), px(2), py(2))
             End If
         Next k
+        Pbf.Dispose()
     End Sub
 
     '***再描画
@@ -806,8 +816,14 @@ Public Class BarsVRPos9
 
         Xmb = e.X
         Ymb = e.Y
+        ' Xms and Yms keep the press point, the fixed corner of the frame. A click without a drag
+        ' gives a frame of no size.
+        Xms = Xmb
+        Yms = Ymb
         Xmouse(1) = Xmb
         Ymouse(1) = Ymb
+        Xmouse(2) = Xmb
+        Ymouse(2) = Ymb
         KmouseDrag = 1  'マウスモードが"1"のときマウスのドラッグによる
         '新しい枠で描画されるべき範囲を設定する。
     End Sub
@@ -830,6 +846,8 @@ Public Class BarsVRPos9
         End If
         Xmb = e.X
         Ymb = e.Y
+        Xmouse(1) = Xms
+        Ymouse(1) = Yms
         Xmouse(2) = Xmb
         Ymouse(2) = Ymb
         ' start point の座標よりも小さくならないように調整
@@ -978,6 +996,7 @@ Public Class BarsVRPos9
         If kerr < 0 Then
             MsgBox("結果ファイルの読み込みでエラーになりました！", MsgBoxStyle.OkOnly, "データエラー")
             Me.Close()
+            Exit Sub
         End If
         Call DispRateAnim(DispRatio, delta)
 

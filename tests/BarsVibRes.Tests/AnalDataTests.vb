@@ -1,10 +1,12 @@
 Imports System.Linq
 
 Public Class AnalDataTests
-    ' Job 3: structure file → densities → mass matrix → AnalDat6 → saved …VR.dat.
+    ' Job 3: structure file → densities → mass matrix → AnalDat6 → saved …VR.dat, named after the
+    ' structure file also in a folder whose name has a dot.
     <Fact>
     Public Sub SavesMassMatrixAsAnalysisData()
-        Dim dir = WorkDir()
+        Dim dir = Directory.CreateDirectory(Path.Combine(WorkDir(), "v1.2")).FullName
+        File.Copy(Path.Combine(DataDir(), "frame.dat"), Path.Combine(dir, "frame.dat"))
         Dim struct = Path.Combine(dir, "frame.dat")
         Dim dataFile = Path.Combine(dir, "frameVR.dat")
         Run(Sub()

@@ -24,7 +24,7 @@ Public Class MenuTests
             End Sub)
     End Sub
 
-    ' Job 2: the structure drawing opens on a structure file and draws it.
+    ' Job 2: the structure drawing opens on a structure file and draws it; dragging and panning.
     <Fact>
     Public Sub DrawsStructure()
         Dim dir = WorkDir()
@@ -37,6 +37,7 @@ Public Class MenuTests
                 Assert.NotNull(draw)
                 Assert.Equal("門形ラーメンの試験モデル", draw.Label1.Text)
                 Assert.True(Drawn(draw.PictureBox1.Image) > 300)
+                DragsAndPans(draw.PictureBox1, True)
             End Sub)
     End Sub
 

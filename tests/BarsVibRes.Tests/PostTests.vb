@@ -24,7 +24,9 @@ Public Class PostTests
         Return Rows(ResultFile, marker, count).Where(Function(r) CSng(r(0)) = 0.5F).ToList()
     End Function
 
-    ' Job 6: displacement diagram at step 50 from the file's values; the maxima on request.
+    ' Job 6: displacement diagram at step 50 from the file's values; the maxima on request;
+    ' dragging and panning; without the structure and with the number size left empty; back to
+    ' the view before draw-all after a node's label was shown.
     <Fact>
     Public Sub DisplacementDiagram()
         Run(Sub()
@@ -32,8 +34,22 @@ Public Class PostTests
                 Dim pos5 = Find(Of BarsVRPos5)()
                 pos5.TextBox1.Text = "50"
                 pos5.Button1.PerformClick()
-                Assert.NotNull(Find(Of BarsVRPos6)())
+                Dim pos6 = Find(Of BarsVRPos6)()
+                Assert.NotNull(pos6)
                 pos5.Button3.PerformClick()
+                DragsAndPans(pos6.PictureBox1, True)
+                pos6.Button8.PerformClick()
+                pos6.TextBox1.Text = ""
+                pos6.Button5.PerformClick()
+                pos6.Button8.PerformClick()
+                Dim x = Xnew(3), y = Ynew(3)
+                XYCalc2(Kaxis, x, y)
+                Mouse(pos6.PictureBox1, "Down", MouseButtons.Right, CInt(x), CInt(y))
+                Assert.Equal(3, KmousePoint)
+                pos6.Button3.PerformClick()
+                pos6.Button5.PerformClick()
+                pos6.Button6.PerformClick()
+                Assert.Equal({1, 3}, {KE1, KE2})
             End Sub)
         Dim row = StepRows("＜変位データ＞", 4)(2)
         Assert.Equal(CSng(row(2)), Tdisp(3, 1))
@@ -41,7 +57,38 @@ Public Class PostTests
         Assert.Contains(Seen, Function(s) s.StartsWith("最大値データ|") And s.Contains("δX"))
     End Sub
 
-    ' Job 7: stress diagram of σb max at step 50.
+    ' The result processing on a result whose output steps end with one that is not a multiple
+    ' of the output step (100 after 90, every 30 steps): the diagrams of its last step (jobs 6
+    ' and 7). On the analysis data file chosen as the result, and on a result cut short after
+    ' step 50's header: the processing refuses them, and the diagrams and the animation (job 9)
+    ' stop with an error, without hanging.
+    <Fact>
+    Public Sub OddAndBadResults()
+        Dim sparse = Calculate(MakeData(WorkDir(), 0), outputStep:="30")
+        Dim cut = Path.Combine(Dir, "cut.rep")
+        Dim lines = File.ReadAllLines(ResultFile)
+        File.WriteAllLines(cut, lines.Take(Array.IndexOf(lines, "＜時間メッシュ番号、時間＞, 50, .5") + 1))
+        Run(Sub()
+                For task = 1 To 2
+                    Post(task, sparse)
+                    Find(Of BarsVRPos5)().TextBox1.Text = "100"
+                    Find(Of BarsVRPos5)().Button1.PerformClick()
+                Next
+                Assert.NotNull(Find(Of BarsVRPos6)())
+                Assert.NotNull(Find(Of BarsVRPos3)())
+                For Each f In Application.OpenForms.Cast(Of Form)().ToArray() : f.Close() : Next
+                Post(1, DataFile)
+                Assert.Null(Find(Of BarsVRPos5)())
+                Post(1, cut)
+                Find(Of BarsVRPos5)().TextBox1.Text = "100"
+                Assert.Throws(Of NullReferenceException)(Sub() Find(Of BarsVRPos5)().Button1.PerformClick())
+                Post(4, cut)
+                Assert.True(Find(Of BarsVRPos9)().IsDisposed)
+            End Sub)
+        Assert.Equal({"ファイルエラー|計算結果ファイルにデータがありません！", "データエラー|結果ファイルの読み込みでエラーになりました！"}, Seen)
+    End Sub
+
+    ' Job 7: stress diagram of σb max at step 50; dragging and panning.
     <Fact>
     Public Sub StressDiagram()
         Run(Sub()
@@ -50,7 +97,7 @@ Public Class PostTests
                 pos5.TextBox1.Text = "50"
                 pos5.RadioButton3.Checked = True
                 pos5.Button1.PerformClick()
-                Assert.NotNull(Find(Of BarsVRPos3)())
+                DragsAndPans(Find(Of BarsVRPos3)().PictureBox1, True)
             End Sub)
         Dim stress = StepRows("＊＊ 応力・軸力等の出力 ＊＊", 6)
         Dim values = File.ReadAllLines(Fy2).Skip(2).Select(Function(l) CSng(l.Split(","c)(2))).ToArray()
@@ -91,7 +138,8 @@ Public Class PostTests
         Assert.Equal("ファイル出力完了|グラフデータをファイルへ出力しました。", Seen(4))
     End Sub
 
-    ' Job 9: the animation runs, and saving writes one JPEG frame per output step.
+    ' Job 9: the animation runs, and saving writes one JPEG frame per output step, each with its
+    ' step's shape; dragging.
     <Fact>
     Public Sub AnimationFrames()
         Dim jpg = Path.Combine(Dir, "anim.jpg")
@@ -103,11 +151,25 @@ Public Class PostTests
                 SavePath = jpg
                 pos9.Button4.PerformClick()
                 pos9.Button5.PerformClick()
+                DragsAndPans(pos9.PictureBox1, False)
             End Sub)
         Assert.Contains("動作終了|アニメーションが終了しました！", Seen)
         Assert.Contains("動作終了|スライドのファイル保存が終了しました！", Seen)
         Assert.Equal(11, Directory.GetFiles(Dir, "anim*.jpg").Length)
         Assert.True(File.Exists(Path.Combine(Dir, "anim_0010.jpg")))
+        ' The blue shape below the caption: at rest at step 0, moved at step 50.
+        Dim shape = Function(name As String)
+                        Dim bmp As New Bitmap(Path.Combine(Dir, name))
+                        Dim blue As New List(Of Integer)
+                        For py = 40 To bmp.Height - 1 Step 2
+                            For px = 0 To bmp.Width - 1 Step 2
+                                Dim c = bmp.GetPixel(px, py)
+                                If c.B > 150 And c.R < 100 Then blue.Add(py * bmp.Width + px)
+                            Next
+                        Next
+                        Return blue
+                    End Function
+        Assert.NotEqual(shape("anim.jpg"), shape("anim_0005.jpg"))
     End Sub
 
     ' Job 10: the spectrum of a displacement that follows a 5 Hz sine peaks at 5 Hz; a

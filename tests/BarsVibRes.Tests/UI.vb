@@ -95,6 +95,34 @@ Friend Module UI
         End If
     End Sub
 
+    ' Raises the control's mouse event ("Down", "Move" or "Up") as a press of the button would.
+    Public Sub Mouse(ByVal c As Control, ByVal kind As String, ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
+        GetType(Control).GetMethod("OnMouse" & kind, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {New MouseEventArgs(button, 1, x, y, 0)})
+    End Sub
+
+    ' The drawings of jobs 2, 6, 7 and 9 zoom to a frame dragged with the left button: dragged up
+    ' and to the left, the frame keeps the press point as its corner (the zoom is declined here).
+    ' Where the middle button pans, the view moves by the drag, and a later press and release
+    ' without a move leaves it where it is.
+    Public Sub DragsAndPans(ByVal pic As Control, ByVal pans As Boolean)
+        Answers.Enqueue("No")
+        Mouse(pic, "Down", MouseButtons.Left, 300, 300)
+        Mouse(pic, "Move", MouseButtons.Left, 250, 260)
+        Mouse(pic, "Move", MouseButtons.Left, 200, 220)
+        Mouse(pic, "Up", MouseButtons.Left, 200, 220)
+        Assert.Equal({200.0F, 300.0F, 220.0F, 300.0F}, {Xmouse(1), Xmouse(2), Ymouse(1), Ymouse(2)})
+        If Not pans Then Exit Sub
+        Dim form = pic.FindForm()
+        Dim xmove = form.GetType().GetField("Xmove", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Mouse(pic, "Down", MouseButtons.Middle, 100, 100)
+        Mouse(pic, "Move", MouseButtons.Middle, 150, 160)
+        Mouse(pic, "Up", MouseButtons.Middle, 150, 160)
+        Assert.Equal(50.0F, CSng(xmove.GetValue(form)))
+        Mouse(pic, "Down", MouseButtons.Middle, 200, 200)
+        Mouse(pic, "Up", MouseButtons.Middle, 200, 200)
+        Assert.Equal(50.0F, CSng(xmove.GetValue(form)))
+    End Sub
+
     ' The number of dark pixels, every second one in each direction.
     Public Function Drawn(ByVal pic As Image) As Integer
         Dim bmp = CType(pic, Bitmap)
