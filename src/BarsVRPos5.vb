@@ -191,11 +191,12 @@ Public Class BarsVRPos5
         aa = fl.ReadLine
         Res = Res + Cr + aa
         '
-        For i = 1 To 2
+        ' The excitation rows (none when the excitation ended before the first output step, or
+        ' one per excited direction) and the 全δ row before the kept lines are skipped.
+        Do
             aa = fl.ReadLine
-        Next
-        ' The number of displacement maximum lines kept depends on Ntype; the two lines before
-        ' them are skipped.
+        Loop Until aa Is Nothing OrElse aa.StartsWith("全δ")
+        ' The number of displacement maximum lines kept depends on Ntype.
         If Ntype = 1 Then
             n = 3
         Else

@@ -59,12 +59,12 @@ Public Class PostTests
 
     ' The result processing on a result whose output steps end with one that is not a multiple
     ' of the output step (100 after 90, every 30 steps): the diagrams of its last step (jobs 6
-    ' and 7). On the analysis data file chosen as the result, and on a result cut short after
+    ' and 7) and, as its excitation ended before step 30, the maxima without an excitation row. On the analysis data file chosen as the result, and on a result cut short after
     ' step 50's header: the processing refuses them, and the diagrams and the animation (job 9)
     ' stop with an error, without hanging.
     <Fact>
     Public Sub OddAndBadResults()
-        Dim sparse = Calculate(MakeData(WorkDir(), 0), outputStep:="30")
+        Dim sparse = Calculate(MakeData(WorkDir(), 0), "1", "30")
         Dim cut = Path.Combine(Dir, "cut.rep")
         Dim lines = File.ReadAllLines(ResultFile)
         File.WriteAllLines(cut, lines.Take(Array.IndexOf(lines, "＜時間メッシュ番号、時間＞, 50, .5") + 1))
@@ -73,6 +73,7 @@ Public Class PostTests
                     Post(task, sparse)
                     Find(Of BarsVRPos5)().TextBox1.Text = "100"
                     Find(Of BarsVRPos5)().Button1.PerformClick()
+                    If task = 1 Then Find(Of BarsVRPos5)().Button3.PerformClick()
                 Next
                 Assert.NotNull(Find(Of BarsVRPos6)())
                 Assert.NotNull(Find(Of BarsVRPos3)())
@@ -85,7 +86,8 @@ Public Class PostTests
                 Post(4, cut)
                 Assert.True(Find(Of BarsVRPos9)().IsDisposed)
             End Sub)
-        Assert.Equal({"ファイルエラー|計算結果ファイルにデータがありません！", "データエラー|結果ファイルの読み込みでエラーになりました！"}, Seen)
+        Assert.Equal({"δX", "δY", "θ"}, Seen(0).Split({vbCrLf}, StringSplitOptions.None).Skip(2).Take(3).Select(Function(l) l.Split(","c)(0)))
+        Assert.Equal({"ファイルエラー|計算結果ファイルにデータがありません！", "データエラー|結果ファイルの読み込みでエラーになりました！"}, Seen.Skip(1))
     End Sub
 
     ' Job 7: stress diagram of σb max at step 50; dragging and panning.
