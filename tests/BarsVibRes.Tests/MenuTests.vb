@@ -70,8 +70,8 @@ Public Class MenuTests
     Public Sub SameStructureGivenTwoWays()
         Dim dir = WorkDir()
         Dim damped = New String(1) {}
+        Dim dataFile = MakeData(dir, 0, "truss.dat")
         For i = 0 To 1
-            Dim dataFile = MakeData(dir, 0, "truss.dat")
             Run(Sub()
                     DfileInputU(dataFile)
                     Ndamp = 1 : ReDim KPdamp(1, 2), DataDamp(1, 3)
