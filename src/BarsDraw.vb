@@ -155,8 +155,8 @@ Public Class BarsDraw
         ' times the number size.
         If KnumSize < 1 Then KnumSize = 8
         KnumSb = KnumSize * 1.2 + 0.5
-        Dim pt, pu As Point, kfn As Font = New Font("ＭＳ ゴシック", CType(KnumSize, Single))
-        Dim kfm As Font = New Font("ＭＳ ゴシック", CType(KnumSb, Single), FontStyle.Bold)
+        Dim pt, pu As Point, kfn As Font = New Font("ＭＳ ゴシック", KnumSize)
+        Dim kfm As Font = New Font("ＭＳ ゴシック", KnumSb, FontStyle.Bold)
         Dim kfg As Font = New Font("ＭＳ ゴシック", 10)
         Dim br1 As Brush = New SolidBrush(Color.Black)
         Dim br2 As Brush = New SolidBrush(Color.Violet)

@@ -348,13 +348,13 @@ Module BarsVRCom
         inputfile = New System.IO.StreamReader(fxx)
 
         strDatas = inputfile.ReadLine().Split(New Char() {","c})
-        problemName = CType(strDatas(0), String)
+        problemName = strDatas(0)
         If problemName <> "プログラム名" Then
             MsgBox("本ソフトのUTF-8データファイルとは違います！", , "データエラー")
             inputfile.Close()
             Exit Sub
         End If
-        problemName = CType(strDatas(1), String)
+        problemName = strDatas(1)
         If problemName <> "Bars2D" Then
             MsgBox("データファイルが違います！", , "データエラー")
             inputfile.Close()
@@ -519,13 +519,13 @@ Module BarsVRCom
         inputfile = New System.IO.StreamReader(fxx)
 
         strDatas = inputfile.ReadLine().Split(New Char() {","c})
-        problemName = CType(strDatas(0), String)
+        problemName = strDatas(0)
         If problemName <> "プログラム名" Then
             MsgBox("本ソフトのUTF-8データファイルとは違います！", , "データエラー")
             inputfile.Close()
             Exit Sub
         End If
-        problemName = CType(strDatas(1), String)
+        problemName = strDatas(1)
         If problemName <> "BarsVibRes" Then
             MsgBox("データファイルが違います！", , "データエラー")
             inputfile.Close()

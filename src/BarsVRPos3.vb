@@ -230,7 +230,7 @@ Public Class BarsVRPos3
         If KnumSize < 1 Then
             KnumSize = 8
         End If
-        Dim myFont As New Font("ＭＳ ゴシック", CType(KnumSize, Single))
+        Dim myFont As New Font("ＭＳ ゴシック", KnumSize)
         Dim myBlush As Brush = New SolidBrush(Color.Red)
         Dim mybrush2 As Brush = New SolidBrush(Color.Blue)
         sw = 0
@@ -425,9 +425,9 @@ Public Class BarsVRPos3
         ' There is a 40-pixel margin on each side; a 600 x 450 picture gives x 40 to 560 and y 40
         ' to 410.
         Xlower = 40.0#
-        Xupper = CType(PictureBox1.Width - 40, Single)
+        Xupper = PictureBox1.Width - 40
         Ylower = 40.0#
-        Yupper = CType(PictureBox1.Height - 40, Single)
+        Yupper = PictureBox1.Height - 40
     End Sub
 
     Private Sub DrawExecute(ByRef gr As Graphics)
@@ -613,8 +613,8 @@ Public Class BarsVRPos3
         If e.Button = MouseButtons.Left Then
             ' The check excludes the picture box's edge pixels as well as points outside it.
             If e.X > 0 And e.Y > 0 AndAlso e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
-                Xmb = CType(e.X, Single)
-                Ymb = CType(e.Y, Single)
+                Xmb = e.X
+                Ymb = e.Y
                 ' Xms and Yms keep the press point, the fixed corner of the frame. A click
                 ' without a drag gives a frame of no size.
                 Xms = Xmb
@@ -628,8 +628,8 @@ Public Class BarsVRPos3
             End If
         ElseIf e.Button = MouseButtons.Middle Then
             If e.X > 0 And e.Y > 0 AndAlso e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
-                Xm0 = CType(e.X, Single)
-                Ym0 = CType(e.Y, Single)
+                Xm0 = e.X
+                Ym0 = e.Y
                 ' A press without a move commits no pan on release.
                 Xm1 = Xm0
                 Ym1 = Ym0
@@ -655,8 +655,8 @@ Public Class BarsVRPos3
                         Call DrawFocusRect2()
                         KmouseDrag = 1
                     End If
-                    Xmb = CType(e.X, Single)
-                    Ymb = CType(e.Y, Single)
+                    Xmb = e.X
+                    Ymb = e.Y
                     Xmouse(1) = Xms
                     Ymouse(1) = Yms
                     Xmouse(2) = Xmb
