@@ -45,7 +45,7 @@ Public Class BarsDraw
     ''' restored KE1 to KE2 range of KdrawElem is reset.
     ''' </summary>
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-        Dim k1, k As Integer
+        Dim k1 As Integer
         If Nstore > 0 Then
             Nstore = Nstore - 1
             KE1 = KE1Store(Nstore) : KE2 = KE2Store(Nstore)
@@ -105,7 +105,7 @@ Public Class BarsDraw
     ''' 0.05, so kh = 1.
     ''' </summary>
     Private Sub DistCalc(ByRef kh As Integer, ByRef h As Single, ByVal x1 As Single, ByVal y1 As Single, ByVal x2 As Single, ByVal y2 As Single, ByVal xb As Single, ByVal yb As Single)
-        Dim a, b, pa, pb, eps, cx, cy, bz As Single
+        Dim a, b, pa, eps, cx, cy, bz As Single
         pa = 0.1 : kh = 0 : h = 0
         ' A positive product means xb (or yb) lies outside the range that the two ends span on
         ' that axis.
@@ -138,9 +138,9 @@ Public Class BarsDraw
 
     Private Sub DrawExecute(ByRef gr As Graphics)
         Dim ch As String
-        Dim knkode, view, k, k1, kp, kx, kspr, kind, kdr, kv As Integer
+        Dim view, k, k1, kp, kx, kspr, kind, kdr, kv As Integer
         Dim vr(3) As Integer : Dim vp(), vq() As Single
-        Dim ax, ay, azz, ar, bx, by, xl, yl As Single, xs, ys As Single
+        Dim ax, ay, azz, ar, bx, by, xl As Single, xs As Single
         ReDim vp(2), vq(2) : Dim br As Single
         ' Condition flags are rebuilt only when KmouseDchange is set. KpointLoad and KelemLoad are
         ' allocated only when loads exist, and the tests below put Nforce > 0 and Nsurf > 0 before
@@ -304,7 +304,7 @@ Public Class BarsDraw
     ''' control.
     ''' </summary>
     Private Sub DrawFocusRect2()
-        Dim pa As Point, pb, pc As Point, qx As Rectangle
+        Dim pa As Point, pc As Point, qx As Rectangle
         If Xmouse(1) <= Xmouse(2) Then
             pa.X = Xmouse(1) : pc.X = Xmouse(2)
         Else
@@ -326,8 +326,8 @@ Public Class BarsDraw
     ''' model coordinates.
     ''' </summary>
     Private Sub MouseElemSearch(ByVal k1 As Integer, ByVal k2 As Integer, ByRef kx As Integer, ByVal xb As Single, ByVal yb As Single)
-        Dim k, kp, k1x, k2x, kz, kx1, kx2 As Integer, h, e As Single
-        Dim xx1, yy1, xx2, yy2, xb0, yb0 As Single
+        Dim k, kp, k1x, kz, kx1 As Integer, h, e As Single
+        Dim xx1, yy1, xx2, yy2 As Single
         kx = 0 : kz = 0
         For k = k1 To k2
             If KdrawElem(k) > 0 Then
@@ -593,7 +593,7 @@ Public Class BarsDraw
     ''' form is open.
     ''' </summary>
     Private Sub BarsDraw_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim k As Integer : ReDim Xmouse(2) : ReDim Ymouse(2)
+        ReDim Xmouse(2) : ReDim Ymouse(2)
         If Kscreen = 0 Then
             Me.DesktopBounds = Screen.PrimaryScreen.WorkingArea
             PictureBox1.Size = New Size(Me.ClientSize.Width - 192, Me.ClientSize.Height - 132)

@@ -364,7 +364,7 @@ Public Class BarsVRCal3
                       ByVal c3 As Single, ByVal c4 As Single, ByVal cmass As Single, ByVal rlen As Single)
 
         Dim i, j, k As Integer
-        Dim em44, em45, em46, em55, em56, em66 As Single
+        Dim em44, em45, em46, em55, em56 As Single
         Dim em33, em36, em63 As Single
         Dim buf, em13 As Single
 
@@ -661,7 +661,7 @@ Public Class BarsVRCal3
         Dim i, j, k As Integer
         Dim crate1, em44, em45, em46, em55, em56, em66, c2h, c3h, buf, em13 As Single
         Dim em33, em36, em63, em25, em26, em36m As Single
-        Dim em22, em23, em52, em22h, em23h, em55h, em56h As Single
+        Dim em22 As Single
 
         crate1 = 1.0 - Crate
         em13 = cmass / 6                            ''質量マトリックスの作成  '2007.7.23
@@ -1156,7 +1156,7 @@ Public Class BarsVRCal3
     ''' </summary>
     Private Sub DispCheck()
 
-        Dim j, k As Integer
+        Dim j As Integer
         Dim vm, v1 As Single
 
         vm = 0.0F
@@ -1181,8 +1181,8 @@ Public Class BarsVRCal3
                        ByRef ri As Single)
 
         Dim i, j, k, k1, kc, ke, kv As Integer
-        Dim et, ea, eir, eia, ear2, em1, em2, l1 As Single
-        Dim cc, cs, sn, rl, h2 As Single
+        Dim eir, eia, ear2, em1, em2, l1 As Single
+        Dim cs, sn, rl As Single
 
         k = NumMat(ie)
         If k <> kb Then
@@ -1278,8 +1278,8 @@ Public Class BarsVRCal3
                    ByRef e As Single, ByRef area As Single, ByRef ri As Single)
 
         Dim i, j, k, k1, kc, ke, kv As Integer
-        Dim et, ea, eir, eia, ear2, em1, em2, l1 As Single
-        Dim cc, cs, sn, rl, h2 As Single
+        Dim eir, eia, ear2, em1, em2 As Single
+        Dim cs, sn, rl As Single
 
         k = NumMat(ie)
         If k <> kb Then
@@ -1586,8 +1586,8 @@ Public Class BarsVRCal3
     Private Sub ForceCalc(ByVal istep As Integer)
         '----- 2007.7.8[Z方向の節点変位を追加ZDdim=1]
         Dim buf1, buf2 As String
-        Dim i, j, i1, k, k1, k2, k3, k5, ie, ii, jj, iv, kc, ic As Integer
-        Dim em6, buf, buf1a, c1, Ap, T1, T2, T3, T4, Cc1, cphi, sphi As Single
+        Dim i, j, i1, k, k1, k2, k3, ie, ii, jj, iv, kc, ic As Integer
+        Dim em6, buf, Ap, T1, T2, T3, T4, cphi As Single
         Dim zbufa(5) As Single
 
         ' All Nall entries are cleared because TfD also carries DOFs removed from the dynamic
@@ -1725,10 +1725,9 @@ Public Class BarsVRCal3
 
         Dim buf1, buf2 As String
         Dim Disb() As Single
-        Dim ibuf, ib, ic, id, ie, ip, [is], j, jj, kc, kb As Integer
+        Dim ib, ic, id, ie, ip, [is], j, jj, kc, kb As Integer
         Dim irbase As Integer
-        Dim TuTs(), Cdirb As Double
-        Dim sbuf, T1, F1, cc11, cphi, sphi, a1 As Single
+        Dim sbuf, T1, F1, cc11, a1 As Single
 
         ReDim Disb(Nall)
 
@@ -1866,7 +1865,7 @@ Public Class BarsVRCal3
                       ByVal c1 As Single, ByVal zbuf() As Single)
 
         Dim buf As String
-        Dim i, kc As Integer
+        Dim i As Integer
         Dim zz As Single
 
         buf = Str(c1) & ",  " & Str(ie)
@@ -1920,8 +1919,8 @@ Public Class BarsVRCal3
     ''' moment of 1.5.
     ''' </summary>
     Private Sub HLoadSet()
-        Dim i, j, k, ii, kaxis, ie, isurf As Integer
-        Dim w1, dx, dy, Cc1, cphi, sphi, c1, sn, sn0, h1, h2, Aphi1, Aphi2 As Single
+        Dim j, k, kaxis, ie, isurf As Integer
+        Dim w1, dx, dy, cphi, sphi, c1, sn, sn0 As Single
         Dim Bphi(2) As Single
         Dim nel(2), nknot(2) As Integer
 
@@ -1979,9 +1978,9 @@ Public Class BarsVRCal3
     Private Sub HLoadSet2()                                     ''Ntype=3 
 
         Dim Pew(2) As Double
-        Dim i, j, k, kbase, ke, kx, nfix, nviscus As Integer
+        Dim i, j, k, ke, nfix As Integer
         Dim spvisc, dx, dy, rln As Double
-        Dim spcosx, spcosy, spe, sp1, sp2, spz As Double
+        Dim spcosx, spcosy, spe As Double
         Dim nel(2), nknot(2) As Integer
 
         For i = 1 To Nsurf
@@ -2054,7 +2053,7 @@ Public Class BarsVRCal3
     Private Sub InitAdjust(ByVal nx As Integer)        ''10%ずつ戻して「収束」判定（修正）
 
         Dim j As Integer
-        Dim a1, a2, a3 As Single
+        Dim a1, a2 As Single
         a1 = 0.6F                   '旧値戻し率
         a2 = 1.0F - a1              '新値変化率
 
@@ -2162,7 +2161,7 @@ Public Class BarsVRCal3
     ''' assembly.
     ''' </summary>
     Private Sub InitialSet2S(ByVal mb As Integer)
-        Dim i, j, k, kk, kv, kvg, jg, kj, kb, via, vib, jb, kd, ke, km, ie, kc As Integer
+        Dim i, j, k, kk, kv, kvg, jg, kb, via, kd, ke, km, ie, kc As Integer
         Dim h, nfc(), nfe As Integer                ''2007.7.29[2007.7.23<追加]
 
         ReDim nfc(Npoint)
@@ -2423,7 +2422,7 @@ Public Class BarsVRCal3
     Private Sub LoadVibSet(ByRef kh As Integer, ByVal kind As Integer, ByVal istep As Integer, _
                            ByVal nstepb As Integer)                                      'Ver.0.51で追加
         Dim rnx, rx, buf As Single
-        Dim j, k, ic, mc, kc, lc As Integer
+        Dim j, k, ic, mc, kc As Integer
 
         If kh >= 0 Then                                 '振動外力を崩していく場合
             If kh = 0 Then
@@ -2485,7 +2484,7 @@ Public Class BarsVRCal3
     ''' -A·cos/ω and displacement -a/ω², so the support follows the exact harmonic path.
     ''' </summary>
     Private Sub LoadVibSet2(ByVal kind As Integer, ByVal istep As Integer)
-        Dim w, wa, fnp, fsin, fcos, Cf, Cp As Single
+        Dim w, wa, fnp, fsin, fcos, Cp As Single
         Dim j, k, kk, mc, kc, lc As Integer
 
         w = 6.283185F * FreqLVib                        ''円周波数
@@ -2705,9 +2704,9 @@ Public Class BarsVRCal3
     Private Sub MiniSort2(ByVal kind As Integer, ByRef nsort() As Integer, ByVal work() As Single, _
                          ByVal xbuf() As Single, ByVal ybuf() As Single)
 
-        Dim i, ii, m, ip, jk, j1, iq, js, ir As Integer
+        Dim ii, m, ip, jk, j1, iq, js, ir As Integer
         Dim kf, kind2() As Integer
-        Dim k1, kr, work2(), cbuf As Single
+        Dim work2(), cbuf As Single
 
         ReDim kind2(10), work2(10)
         j1 = 1
@@ -2838,8 +2837,8 @@ Public Class BarsVRCal3
     ''' KRcomp maps the reverse.
     ''' </summary>
     Private Sub PnumImproveNew(ByRef mb As Integer, ByVal xbuf() As Single, ByVal ybuf() As Single)
-        Dim j, kb, k, m, ix, jx, jb, mba, mbb, mb0, ii As Integer
-        Dim ksa(), ksb(), nvarb() As Integer
+        Dim j, m, jb, mba, mbb, mb0 As Integer
+        Dim ksa(), ksb() As Integer
 
         ReDim ksa(Npoint), ksb(Npoint), Kcomp(Npoint), KRcomp(Npoint), NvarP(Npoint)
         For j = 1 To Npoint                             ''KtypeA
@@ -2904,7 +2903,7 @@ Public Class BarsVRCal3
     Private Sub ReqTime(ByVal crate As Single, ByVal rmesh As Single, ByVal b1 As Single)
 
         Dim buf, tima As String
-        Dim b2, t1 As Single
+        Dim t1 As Single
         Dim g1 As Graphics = PictureBox2.CreateGraphics
         '-----2007.7.2[タイマーなし『crateを追加』]
 
@@ -2991,11 +2990,10 @@ Public Class BarsVRCal3
     ''' </summary>
     Private Sub ResFile2U(ByVal kh As Integer, ByVal istep As Integer)
         '----- 2007.7.8[Z方向の節点変位を追加ZDdim=1]
-        Dim confa, kconf, sbuf As String
-        Dim Disp As String
+        Dim sbuf As String
         Dim buf1, buf2 As String
-        Dim i, j, k, k1, k2, k3, mm, ip, jj, kc As Integer
-        Dim T1, T2, c1, c2, buf As Single
+        Dim i, j, mm, ip, jj, kc As Integer
+        Dim c1, c2, buf As Single
         Dim zbuf(3) As Single
 
         sbuf = "-------------------------------------------------------"
@@ -3096,10 +3094,10 @@ Public Class BarsVRCal3
     ''' been read.
     ''' </summary>
     Private Sub ResFile3U(ByVal iconv As Integer)
-        Dim buf2, buf, sbuf, zazu() As String
+        Dim buf2, buf, sbuf As String
         Dim i, j As Integer
-        Dim ic1, ic2, ic3 As Integer
-        Dim kk, ip, ix, m1, m2, mx, kf1, kf2, kf3, kf4 As Integer
+        Dim ic1 As Integer
+        Dim kf1, kf2, kf3 As Integer
 
         buf = ""
         sbuf = "-------------------------------------------------------"
@@ -3337,7 +3335,7 @@ Public Class BarsVRCal3
     ''' </summary>
     Private Sub RoundPrep2(ByRef kind As Integer, ByRef nb As Integer, ByVal zb As Single)
         Dim buf As String
-        Dim k, ks, k1 As Integer
+        Dim k, ks As Integer
 
         buf = LTrim(Str(zb))
         k = Len(buf)
@@ -3364,8 +3362,8 @@ Public Class BarsVRCal3
                           ByVal ybuf() As Single)
 
         Dim j As Integer
-        Dim nsort(), kind2() As Integer
-        Dim work(), cbuf As Single
+        Dim nsort() As Integer
+        Dim work() As Single
 
         ReDim nsort(Npoint), work(Npoint)
         Select Case kind
@@ -3395,7 +3393,7 @@ Public Class BarsVRCal3
     Private Sub ShellSortStd(ByVal nx As Integer, ByRef nsort() As Integer, ByRef work() As Single)
 
         Dim i, md, m1, ibase, kx As Integer
-        Dim tb1, cbuf As Single
+        Dim cbuf As Single
 
         '' nx：(1 - nx) 個の配列データ
         '' ソートデータは work(i)
@@ -3435,8 +3433,8 @@ Public Class BarsVRCal3
     ''' </summary>
     Private Sub Solver1(ByVal nx As Integer)
         Dim buf1, buf2 As String
-        Dim nrc, j, k1, k2, ik, j1, k3, ke, kj, ie, kb, k, ke2 As Integer
-        Dim buf, bufa As Double
+        Dim nrc, j, k1, k2, ik, j1, k3, ke, kj, ie, kb, ke2 As Integer
+        Dim buf As Double
         Dim g1 As Graphics = PictureBox2.CreateGraphics()
         Dim fnt As New Font("ＭＳ ゴシック", 9)
         Dim brs As Brush = New SolidBrush(Color.Black)
@@ -3494,8 +3492,8 @@ Public Class BarsVRCal3
     ''' </summary>
     Private Sub Solver2(ByVal mh As Integer, ByVal nx As Integer)
         Dim buf1, buf2 As String
-        Dim k1, k, i1, k3, ie, ik, j1, k2, kj, i, j, Jm, csig As Integer
-        Dim cx, cbuf As Double
+        Dim k1, k, k3, ie, ik, j1, k2, kj, i, j, Jm, csig As Integer
+        Dim cbuf As Double
         Dim g1 As Graphics = PictureBox2.CreateGraphics()
         Dim fnt As New Font("ＭＳ ゴシック", 9)
         Dim brs As Brush = New SolidBrush(Color.Black)
@@ -3567,7 +3565,7 @@ Public Class BarsVRCal3
     Private Sub SpringSet()
 
         Dim i, j, k, im, ie, k1, k3, k4, kc, nspr, ig As Integer
-        Dim buf, alphe As Single
+        Dim alphe As Single
         Dim Trb(2), Trb2(2), c1(2), c2(2), qrz(2), qrz2(2) As Single
 
         For k = 1 To Nspring
@@ -3675,7 +3673,7 @@ Public Class BarsVRCal3
     ''' Same as Store, but with Idiag before MatrixReduct, and it also adds Em into RMmatb.
     ''' </summary>
     Private Sub StoreS()                            ''【SかつRmatbを求める】
-        Dim k, i, j, ii, jj, im, ip, ibase As Integer
+        Dim k, i, ii, jj, im, ip, ibase As Integer
 
         For k = 1 To Nvar
             ii = NPrefer(k)
@@ -3804,7 +3802,7 @@ Public Class BarsVRCal3
     ''' = 2 gives -6 in y at each end and moments of magnitude 2.
     ''' </summary>
     Private Sub WeightLoad()                        ''重量による反力
-        Dim i, j, ie, kaxis, kmatt() As Integer
+        Dim i, j, ie, kaxis As Integer
         Dim k1, kb As Integer
         Dim buf1u, buf2u, buf3u, h3u, wg, rlx, cph, sph, sn, sn0, g1 As Single
 
@@ -3868,8 +3866,8 @@ Public Class BarsVRCal3
     ''' Other kinds halve it, with E1 = sp(1)·L/6. The axial part is always halved.
     ''' </summary>
     Private Sub WeightLoad2()                        ''重量による反力'2007.9.28/8
-        Dim j, i, ie, ke, nfix, kb, k1, kmatt() As Integer
-        Dim buf1u, buf2u, bf3u, wg, rle, cph, sph, sn, sn0, g1, h3u, qx, E1 As Double
+        Dim j, i, ie, nfix, kb, k1 As Integer
+        Dim buf1u, buf2u, wg, rle, cph, sph, g1, h3u, E1 As Double
         Dim sp(2), b3 As Double
 
         kb = 0
@@ -3951,17 +3949,17 @@ Public Class BarsVRCal3
     ''' Everything runs here as soon as the form loads, and the form closes itself at the end.
     ''' </summary>
     Private Sub BarsVRCal3_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim kq, i, ip, ieu As Integer
+        Dim kq, i, ip As Integer
         Dim j, k, ie, iv, ic1, jx, ix, nvb As Integer
-        Dim iprint, kst, KTypeA, kx, kxm, mb, ipr As Integer
+        Dim iprint, kst, kx, kxm, mb As Integer
         Dim fnt As New Font("ＭＳ ゴシック", 9)
         Dim brs As Brush = New SolidBrush(Color.Black)
-        Dim itime, nbp, i7 As Integer
-        Dim tima, buf1, buf2 As String
+        Dim i7 As Integer
+        Dim buf1, buf2 As String
 
         Dim XY(), DiX() As Single
-        Dim comp, F1u, w, wa, dw1, dw2, rob, tdiv, nx, nbep, buf3 As Single
-        Dim ubuf, sx, tdiv1, a1 As Single
+        Dim F1u, dw1, tdiv, nx, nbep As Single
+        Dim a1 As Single
         Dim e1, rou, r1, eb As Single
         Dim g1 As Graphics = PictureBox1.CreateGraphics()
         Dim date1, date2 As Date

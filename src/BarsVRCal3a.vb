@@ -256,7 +256,7 @@ ByRef area As Single)
         '      Em = transp(Trans) * Em * Trans ; Transformation
         Dim ia, ib As Integer
         Dim ic, k1, k2 As Integer
-        Dim k3, kc, kd As Integer
+        Dim k3, kd As Integer
         Dim kp As Integer
         Dim temp, s As Single
         Dim c As Single
@@ -398,7 +398,7 @@ ByRef area As Single)
         'nall(total dof) ---> norder(total unknown dof)
         'Reduction of force vector
 
-        Dim ia, ib, i1 As Integer
+        Dim ia, i1 As Integer
 
         Norder = Nall
         i1 = 0

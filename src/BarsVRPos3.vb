@@ -50,7 +50,7 @@ Public Class BarsVRPos3
     End Sub
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-        Dim k, ip, npc As Integer
+        Dim k As Integer
 
         ' The current view sits in slot Nstore, so after the decrement that slot holds the
         ' previous view. At Nstore 0 there is no earlier view and nothing happens.
@@ -96,8 +96,8 @@ Public Class BarsVRPos3
 
     Private Sub CfileInput2(ByVal fxx As String)
         Dim buf As String
-        Dim kmd, ie, n, ipc, icase, kf As Integer
-        Dim ip() As Integer, tfa As Single, jloc1, jloc2, k, kcheck As Integer
+        Dim kmd, ie, n, kf As Integer
+        Dim ip() As Integer, tfa As Single, k, kcheck As Integer
 
         ' ip marks nodes already given a value in this read. Tf and Kelem are not cleared, so a
         ' node touched by no drawn element keeps what it held before.
@@ -155,7 +155,7 @@ Public Class BarsVRPos3
     ''' </summary>
     Private Sub Debug1()
         Dim buf As String
-        Dim ie, k, ip As Integer
+        Dim ie, k As Integer
 
         ie = FreeFile()
         FileOpen(ie, "debug.dat", OpenMode.Output)
@@ -221,7 +221,6 @@ Public Class BarsVRPos3
     Private Sub DispDraw(ByVal gr As Graphics, ByVal icheck As Integer, ByVal k1 As Integer, ByVal k2 As Integer, _
                         ByRef smax As Single, ByRef smin As Single, ByVal ratiodraw As Single)
         Dim buf As String
-        Dim imax As Integer
         Dim sw, k, ib, ipa, ipb As Integer
         Dim tfa, r0, sx, sy, r2, x0, y0, x1, y1 As Single
         Dim imodal(2), ielem(2) As Integer
@@ -432,12 +431,9 @@ Public Class BarsVRPos3
 
     Private Sub DrawExecute(ByRef gr As Graphics)
         Dim buf, maxv As String
-        Dim k, kf, kf1, kic, ip, kb, icheck, kn As Integer
-        Dim ratio, smin, smax, ang, tstep, fact As Single
-        Dim dx, dy, sbump As Single
-        Dim LX, LY, hd, vd As Single
-        Dim kase As Integer
-        Dim yval As Single
+        Dim k, kf, kb, kn As Integer
+        Dim ratio, smin, smax, fact As Single
+        Dim LX, LY, vd As Single
         Dim myPen As New Pen(Color.Blue, 3)
 
         ' Text box and check box settings are read first, so every draw uses what is currently
@@ -644,7 +640,7 @@ Public Class BarsVRPos3
     End Sub
 
     Private Sub PictureBox1_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
-        Dim idel, nd As Integer
+        Dim idel As Integer
 
         If e.Button = MouseButtons.Left Then
             If e.X <> Xmb Or e.Y <> Ymb Then
@@ -708,7 +704,7 @@ Public Class BarsVRPos3
 
     Private Sub PictureBox1_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp
         If e.Button = MouseButtons.Left Then
-            Dim x1, y1, xold1, xold2, yold1, yold2 As Integer
+            Dim x1, xold1, xold2 As Integer
             Dim xm1, xm2, ym1, ym2 As Single
             Dim gr As Graphics
 

@@ -122,7 +122,7 @@ Public Class BarsVRPos6
                   ByVal k1 As Integer, ByVal k2 As Integer,
                   ByRef dxb As Single, ByRef dyb As Single)
         'icheck=1,2用
-        Dim k, kcheck, node, klast As Integer
+        Dim k, node, klast As Integer
         Dim xa, ya As Single
         Dim xx(2), yy(2) As Single
         Dim px, qx As Single
@@ -179,13 +179,13 @@ Public Class BarsVRPos6
     Private Sub DrawExecute(ByRef gr As Graphics)
         Dim dxbuf As String = "δXmax＝"
         Dim dybuf As String = "δYmax＝"
-        Dim sbuf, Lab6Buf As String
+        Dim sbuf As String
         Dim k As Integer
         Dim ix, iy As Integer
         Dim icheck As Integer
         Dim dpix, dpiy As Single
         Dim dxb, dyb As Single
-        Dim ratio, mrange, nrange, txt1 As Single
+        Dim ratio, mrange, nrange As Single
         '
         dpix = gr.DpiX
         dpiy = gr.DpiY
@@ -325,7 +325,7 @@ Public Class BarsVRPos6
     '
     Private Sub Button6_Click(ByVal sender As System.Object,
                     ByVal e As System.EventArgs) Handles Button6.Click   '前の描画
-        Dim nx, ix, iy As Integer
+        Dim iy As Integer
 
         ' Slot 0 is the oldest view, so there is nothing earlier to go back to.
         If Nstore <= 0 Then Exit Sub
@@ -379,7 +379,7 @@ Public Class BarsVRPos6
     '
     Private Sub MousePointDisp(ByRef gr As Graphics) 'マウス位置での変位表示
         Dim sbuf As String
-        Dim kbuf, k, i, j As Integer
+        Dim k, i, j As Integer
         Dim xx, yy, r2, dx, dy As Single
         Dim dlab(2) As Single
         Dim p As New System.Drawing.Pen(Color.Purple)
@@ -464,7 +464,7 @@ Public Class BarsVRPos6
                   ByVal icheck As Integer,
                   ByVal k1 As Integer, ByVal k2 As Integer)
         '初期の要素図の描画
-        Dim k, kcheck, node, klast As Integer
+        Dim k, node, klast As Integer
         Dim xa, ya As Single
         Dim xx(2), yy(2) As Single
 
@@ -662,7 +662,7 @@ Public Class BarsVRPos6
     '
     Private Sub PictureBox1_MouseUp(ByVal sender As Object,
             ByVal e As MouseEventArgs) Handles PictureBox1.MouseUp
-        Dim i, k1, k2, ibuf As Integer
+        Dim k1 As Integer
         Dim bufkdraw As Integer()
         Dim kmb, kdA, kdE As Integer
         Dim xa, ya, xb, yb As Single
@@ -726,7 +726,7 @@ Public Class BarsVRPos6
     '
     Private Sub PictureBox1_MouseWheel(ByVal sender As Object,
                ByVal e As MouseEventArgs) Handles PictureBox1.MouseWheel
-        Dim w, h, l, m, n As Integer
+        Dim w, h, m, n As Integer
         Dim ratio0, ratio1 As Single
         Dim gr As Graphics
 

@@ -26,7 +26,7 @@ Public Class BarsVRPos9
         Dim sr As New System.IO.StreamReader(fxx)
         Dim i, j, ndiv, nct, nentry, k, ke, kp, knum As Integer
         Dim st() As String
-        Dim xc, yc As Single
+        Dim xc As Single
 
         If KAnal = 0 Then
             ndiv = Kmax
@@ -264,7 +264,7 @@ Public Class BarsVRPos9
 
     '***図の描画
     Private Sub DispDraw(ByVal gr As Graphics, ByVal icheck As Integer, ByVal k1 As Integer, ByVal k2 As Integer, ByRef dxb As Single, ByRef dyb As Single)
-        Dim j, k, ke, kp, kerr As Integer
+        Dim k, ke, kp As Integer
         Dim xd, yd, x, y As Single
         Dim px(2) As Single
         Dim py(2) As Single
@@ -299,7 +299,6 @@ Public Class BarsVRPos9
         Dim kerr As Integer
         Dim rx, ry As Single 'X方向とY方向の印刷解像度 
         Dim xb, yb, xfull, yfull, xfactor As Single  'デバイス座標
-        Dim xum, xlm, yum, ylm, asize As Single 'デバイス座標
         Dim xmin, ymin, xmax, ymax As Single
 
         rx = gr.DpiX
@@ -382,7 +381,7 @@ Public Class BarsVRPos9
 
     '***実行
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim j, i, ndiv, nct, nend As Integer
+        Dim j, i, ndiv, nct As Integer
         Dim kct, kct2 As Date  '計算経過時間
         Dim bfont As New Font("ＭＳ ゴシック", 9)
         Dim sbrush As Brush = New SolidBrush(Color.Green)
@@ -524,12 +523,11 @@ Public Class BarsVRPos9
 
     '***ビットマップファイルの実行
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-        Dim st As String
         Dim bfont As New Font("ＭＳ ゴシック", 9)
         Dim sbrush As Brush = New SolidBrush(Color.Green)
         Dim Fb, Fxb As String
         Dim Fentry As Integer 'ファイル変更ステップ数カウント用
-        Dim knum, nd, nct, ndiv, kh As Integer
+        Dim nct, ndiv, kh As Integer
 
         Fb = "" : Fxb = ""
         Dim Pic As New Bitmap(PictureBox1.Width, PictureBox1.Height)
@@ -689,8 +687,8 @@ Public Class BarsVRPos9
 
     '***初期画像の作画
     Private Sub InitialDraw(ByVal gr As Graphics, ByVal icheck As Integer, ByVal k1 As Integer, ByVal k2 As Integer)
-        Dim j, k, ke, kp, kerr As Integer
-        Dim xd, yd, xp, yp As Single
+        Dim k, ke, kp As Integer
+        Dim xp, yp As Single
         Dim px(2) As Single
         Dim py(2) As Single
         Dim Pbf As New Pen(Color.Black)
@@ -790,7 +788,7 @@ Public Class BarsVRPos9
 
     '時刻計測ルーチン（秒として返す）
     Private Function TimeLap(ByVal date1 As Date, ByVal date2 As Date) As Single
-        Dim time1, time2, timed As Single  'タイム
+        Dim time1, time2 As Single  'タイム
         Dim kday As Single   '日数 
 
         kday = 0
@@ -875,7 +873,7 @@ Public Class BarsVRPos9
 
     Private Sub PictureBox1_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles PictureBox1.MouseUp
         If e.Button <> MouseButtons.Left Then Exit Sub
-        Dim k, ke1b, ke2b, kerr As Integer
+        Dim k, ke1b, ke2b As Integer
         Dim msgf As Integer
         Dim gr As Graphics = PictureBox1.CreateGraphics()
         Dim kfocus() As Integer
