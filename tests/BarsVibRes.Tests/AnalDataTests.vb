@@ -1,7 +1,7 @@
 Imports System.Linq
 
 Public Class AnalDataTests
-    ' Job 3: structure file → densities → mass matrix → AnalDat6 → saved …VR.dat, named after the
+    ' Structure file → densities → mass matrix → AnalDat6 → saved …VR.dat, named after the
     ' structure file also in a folder whose name has a dot.
     <Fact>
     Public Sub SavesMassMatrixAsAnalysisData()
@@ -33,7 +33,7 @@ Public Class AnalDataTests
         Assert.Equal(10.0F, FLvibTime(1, 1))
     End Sub
 
-    ' Job 4: an existing file is edited and saved; a node outside the model is refused, and
+    ' An existing file is edited and saved; a node outside the model is refused, and
     ' closing with unsaved edits asks first.
     <Fact>
     Public Sub EditsExistingData()

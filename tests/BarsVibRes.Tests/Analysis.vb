@@ -2,7 +2,7 @@ Imports System.Collections.Generic
 Imports System.Linq
 
 ''' <summary>
-''' Builds analysis data the way jobs 3 and 4 do: the structure file, the mass matrix from
+''' Builds analysis data the way the menu and AnalDat6 do: the structure file, the mass matrix from
 ''' BarsVRCal3a (its save question answered No), then one excitation, written by DfileOutU.
 ''' </summary>
 Friend Module Analysis
@@ -39,7 +39,7 @@ Friend Module Analysis
         Return dataFile
     End Function
 
-    ' Runs the menu's calculation (job 5) of dataFile into dataFile's name & ".rep", the
+    ' Runs the menu's calculation of dataFile into dataFile's name & ".rep", the
     ' excitation table's step being excitationStep times the time step (the menu's default is 1),
     ' the output every outputStep steps, with static loads when asked.
     Public Function Calculate(ByVal dataFile As String, Optional ByVal excitationStep As String = "50", Optional ByVal outputStep As String = "10", Optional ByVal staticLoads As Boolean = False) As String

@@ -1,7 +1,7 @@
 Imports System.Linq
 
 Public Class MenuTests
-    ' Job 1: the last files and the recent-file list are kept in DirOpen between runs.
+    ' The last files and the recent-file list are kept in DirOpen between runs.
     <Fact>
     Public Sub KeepsLastFilesBetweenRuns()
         Dim dir = WorkDir()
@@ -24,7 +24,7 @@ Public Class MenuTests
             End Sub)
     End Sub
 
-    ' Job 2: the structure drawing opens on a structure file and draws it; dragging and panning.
+    ' The structure drawing opens on a structure file and draws it; dragging and panning.
     <Fact>
     Public Sub DrawsStructure()
         Dim dir = WorkDir()
@@ -41,7 +41,7 @@ Public Class MenuTests
             End Sub)
     End Sub
 
-    ' Job 5: general response (KAnal 0); the maxima agree with the step rows.
+    ' General response (KAnal 0); the maxima agree with the step rows.
     <Fact>
     Public Sub CalculatesGeneralResponse()
         Dim dir = WorkDir()
@@ -112,7 +112,7 @@ Public Class MenuTests
         Next
     End Sub
 
-    ' Job 5: frequency response (KAnal 1) converges and records one cycle.
+    ' Frequency response (KAnal 1) converges and records one cycle.
     <Fact>
     Public Sub CalculatesFrequencyResponse()
         Dim dir = WorkDir()

@@ -1,7 +1,7 @@
 Imports System.Linq
 
 ''' <summary>
-''' Jobs 6 to 13: each task of 解析結果の処理, chosen in the menu and set in BarsVRPost.
+''' Each task of 解析結果の処理, chosen in the menu and set in BarsVRPost.
 ''' </summary>
 Public Class PostTests
     Private ReadOnly Dir As String = WorkDir()
@@ -24,7 +24,7 @@ Public Class PostTests
         Return Rows(ResultFile, marker, count).Where(Function(r) CSng(r(0)) = 0.5F).ToList()
     End Function
 
-    ' Job 6: displacement diagram at step 50 from the file's values; the maxima on request;
+    ' Displacement diagram at step 50 from the file's values; the maxima on request;
     ' dragging and panning; without the structure and with the number size left empty; back to
     ' the view before draw-all after a node's label was shown.
     <Fact>
@@ -58,9 +58,9 @@ Public Class PostTests
     End Sub
 
     ' The result processing on a result whose output steps end with one that is not a multiple
-    ' of the output step (100 after 90, every 30 steps): the diagrams of its last step (jobs 6
-    ' and 7) and, as its excitation ended before step 30, the maxima without an excitation row. On the analysis data file chosen as the result, and on a result cut short after
-    ' step 50's header: the processing refuses them, and the diagrams and the animation (job 9)
+    ' of the output step (100 after 90, every 30 steps): the diagrams of its last step
+    ' and, as its excitation ended before step 30, the maxima without an excitation row. On the analysis data file chosen as the result, and on a result cut short after
+    ' step 50's header: the processing refuses them, and the diagrams and the animation
     ' stop with an error, without hanging.
     <Fact>
     Public Sub OddAndBadResults()
@@ -90,7 +90,7 @@ Public Class PostTests
         Assert.Equal({"ファイルエラー|計算結果ファイルにデータがありません！", "データエラー|結果ファイルの読み込みでエラーになりました！"}, Seen.Skip(1))
     End Sub
 
-    ' Job 7: stress diagram of σb max at step 50; dragging and panning.
+    ' Stress diagram of σb max at step 50; dragging and panning.
     <Fact>
     Public Sub StressDiagram()
         Run(Sub()
@@ -109,7 +109,7 @@ Public Class PostTests
         Next
     End Sub
 
-    ' Job 8: graph data of nodes 2 and 3 (δX) and of element 2 (σf), checked against the file;
+    ' Graph data of nodes 2 and 3 (δX) and of element 2 (σf), checked against the file;
     ' bad numbers are refused.
     <Fact>
     Public Sub GraphData()
@@ -140,7 +140,7 @@ Public Class PostTests
         Assert.Equal("ファイル出力完了|グラフデータをファイルへ出力しました。", Seen(4))
     End Sub
 
-    ' Job 9: the animation runs, and saving writes one JPEG frame per output step, each with its
+    ' The animation runs, and saving writes one JPEG frame per output step, each with its
     ' step's shape; dragging.
     <Fact>
     Public Sub AnimationFrames()
@@ -174,7 +174,7 @@ Public Class PostTests
         Assert.NotEqual(shape("anim.jpg"), shape("anim_0005.jpg"))
     End Sub
 
-    ' Job 10: the spectrum of a displacement that follows a 5 Hz sine peaks at 5 Hz; a
+    ' The spectrum of a displacement that follows a 5 Hz sine peaks at 5 Hz; a
     ' frequency-response result is refused.
     <Fact>
     Public Sub FrequencyAnalysis()
@@ -210,7 +210,7 @@ Public Class PostTests
         Assert.Equal("ファイルエラー|周波数応答のフーリエ変換には対応していません！", Seen(0))
     End Sub
 
-    ' Job 11: the rounded copy keeps the file's layout.
+    ' The rounded copy keeps the file's layout.
     <Fact>
     Public Sub RoundedCopy()
         Dim copy = Path.Combine(Dir, "rounded.rep")
@@ -222,7 +222,7 @@ Public Class PostTests
         Assert.Equal(CSng(Summary(ResultFile, "δX")(1)), CSng(Summary(copy, "δX")(1)), 3)
     End Sub
 
-    ' Job 12: the key values are shown and copied to the clipboard on Yes; also for a result
+    ' The key values are shown and copied to the clipboard on Yes; also for a result
     ' whose excitation ended before the first output step, so that it has no excitation rows.
     <Fact>
     Public Sub KeyValues()
@@ -248,7 +248,7 @@ Public Class PostTests
         Assert.Equal(CalcRes, copied)
     End Sub
 
-    ' Job 13: コピー印刷 puts the title and the drawing on the page in the drawing, the
+    ' コピー印刷 puts the title and the drawing on the page in the drawing, the
     ' displacement diagram and the stress diagram, and prints on the CUPS PDF printer that
     ' .ci/run sets up (a handler that breaks the page crashes the print).
     <Fact>

@@ -100,7 +100,7 @@ Friend Module UI
         GetType(Control).GetMethod("OnMouse" & kind, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {New MouseEventArgs(button, 1, x, y, 0)})
     End Sub
 
-    ' The drawings of jobs 2, 6, 7 and 9 zoom to a frame dragged with the left button: dragged up
+    ' BarsDraw, BarsVRPos6, BarsVRPos3 and BarsVRPos9 zoom to a frame dragged with the left button: dragged up
     ' and to the left, the frame keeps the press point as its corner (the zoom is declined here).
     ' Where the middle button pans, the view moves by the drag, and a later press and release
     ' without a move leaves it where it is.
