@@ -2487,10 +2487,10 @@ Public Class BarsVRCal3
         Dim w, wa, fnp, fsin, fcos, Cp As Single
         Dim j, k, kk, mc, kc, lc As Integer
 
-        w = 6.283185F * FreqLVib                        ''円周波数
+        w = Dpai * FreqLVib                             ''円周波数
         ' istep = NdivCyc wraps to angle 0, the same point as the cycle start.
         If istep < NdivCyc Then                         ''istep<NdivCycは、初期加速度計算
-            wa = 6.283185F * istep / NdivCyc
+            wa = Dpai * istep / NdivCyc
         Else
             wa = 0
         End If
