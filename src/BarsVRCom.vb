@@ -1348,10 +1348,10 @@ Module BarsVRCom
         Next np
     End Sub
     Public Sub OptFileIn()
-        Dim msg1 As String
-        msg1 = DirOpen & "\BarsVRMenu.tmp"
+        Dim fxx As String
+        fxx = DirOpen & "\BarsVRMenu.tmp"
         Try
-            Dim inputfile As New System.IO.StreamReader(msg1)
+            Dim inputfile As New System.IO.StreamReader(fxx)
             ' Line order must match OptFileOut. If the file is missing, the current values stay.
             KdataBackup = Val(inputfile.ReadLine())
             Kscreen = Val(inputfile.ReadLine())
@@ -1360,9 +1360,9 @@ Module BarsVRCom
         End Try
     End Sub
     Public Sub OptFileOut()
-        Dim msg1 As String
-        msg1 = DirOpen & "\BarsVRMenu.tmp"
-        Dim outputfile As New System.IO.StreamWriter(msg1) 'ファイル書込
+        Dim fxx As String
+        fxx = DirOpen & "\BarsVRMenu.tmp"
+        Dim outputfile As New System.IO.StreamWriter(fxx) 'ファイル書込
         outputfile.WriteLine(KdataBackup)
         outputfile.WriteLine(Kscreen)
         outputfile.Close()
@@ -1485,10 +1485,10 @@ Module BarsVRCom
         End If
     End Sub
     Public Sub TmpFileIn()
-        Dim msg1 As String
-        msg1 = DirOpen & "\BarsVibRes.tmp"
+        Dim fxx As String
+        fxx = DirOpen & "\BarsVibRes.tmp"
         Try
-            Dim inputfile As New System.IO.StreamReader(msg1)
+            Dim inputfile As New System.IO.StreamReader(fxx)
             ' Line order must match TmpFileOut. If the file is missing, the current values stay.
             Fbars = inputfile.ReadLine()
             Fm = inputfile.ReadLine()
@@ -1498,9 +1498,9 @@ Module BarsVRCom
         End Try
     End Sub
     Public Sub TmpFileOut()
-        Dim msg1 As String
-        msg1 = DirOpen & "\BarsVibRes.tmp"
-        Dim outputfile As New System.IO.StreamWriter(msg1) 'ファイル書込
+        Dim fxx As String
+        fxx = DirOpen & "\BarsVibRes.tmp"
+        Dim outputfile As New System.IO.StreamWriter(fxx) 'ファイル書込
         outputfile.WriteLine(Fbars)
         outputfile.WriteLine(Fm)
         outputfile.WriteLine(Fy)
@@ -1555,10 +1555,10 @@ Module BarsVRCom
     End Sub
     Public Sub UseFileAIn()
         Dim i As Integer
-        Dim msg1 As String
-        msg1 = DirOpen & "\BarsVRUFileA.tmp"
+        Dim fxx As String
+        fxx = DirOpen & "\BarsVRUFileA.tmp"
         Try
-            Dim inputfile As New System.IO.StreamReader(msg1) '入力ファイル
+            Dim inputfile As New System.IO.StreamReader(fxx) '入力ファイル
             ' Lines fill slots from 1 upward. A seventh line is out of range and ends reading
             ' through the Catch. Slots beyond the file's lines keep their earlier values.
             i = 0
@@ -1573,9 +1573,9 @@ Module BarsVRCom
     '
     Public Sub UseFileAOut()
         Dim i As Integer
-        Dim msg1 As String
-        msg1 = DirOpen & "\BarsVRUFileA.tmp"
-        Dim outputfile As New System.IO.StreamWriter(msg1) 'ファイル出力
+        Dim fxx As String
+        fxx = DirOpen & "\BarsVRUFileA.tmp"
+        Dim outputfile As New System.IO.StreamWriter(fxx) 'ファイル出力
         For i = 1 To 6
             ' Here Nothing compares equal to "", so the first unset or empty slot ends the list.
             ' Slot 0 is never written.
@@ -1587,10 +1587,10 @@ Module BarsVRCom
     '
     Public Sub UseFileBIn()
         Dim i As Integer
-        Dim msg1 As String
-        msg1 = DirOpen & "\BarsVRUFileB.tmp"
+        Dim fxx As String
+        fxx = DirOpen & "\BarsVRUFileB.tmp"
         Try
-            Dim inputfile As New System.IO.StreamReader(msg1) '入力ファイル
+            Dim inputfile As New System.IO.StreamReader(fxx) '入力ファイル
             i = 0
             Do While inputfile.Peek() <> -1 '読込ファイルのEof（ファイル終了）関数
                 i = i + 1
@@ -1603,9 +1603,9 @@ Module BarsVRCom
     '
     Public Sub UseFileBOut()
         Dim i As Integer
-        Dim msg1 As String
-        msg1 = DirOpen & "\BarsVRUFileB.tmp"
-        Dim outputfile As New System.IO.StreamWriter(msg1) 'ファイル出力
+        Dim fxx As String
+        fxx = DirOpen & "\BarsVRUFileB.tmp"
+        Dim outputfile As New System.IO.StreamWriter(fxx) 'ファイル出力
         For i = 1 To 6
             If UFileB(i) = "" Then Exit For
             outputfile.WriteLine(UFileB(i))
