@@ -61,11 +61,6 @@ Public Class BarsVRPos5
         fl.ReadLine()
         '
         For i = 1 To Npoint
-            If Ntype < 3 Then
-                Dim k1 As Integer = Ndim
-            Else
-                Dim k2 As Integer = NvarPD(i)
-            End If
             cdata = fl.ReadLine.Split(",")
             ' Only columns 2 and 3 are kept, as the two displacement components of point i.
             Tdisp(i, 1) = cdata(2)
