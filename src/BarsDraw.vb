@@ -571,7 +571,6 @@ Public Class BarsDraw
     Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
         Dim kgr As Graphics = e.Graphics
         Dim kfa As Font = New Font("ＭＳ ゴシック", 12)
-        Dim kfb As Font = New Font("ＭＳ ゴシック", 10)
         Dim br1 As Brush = New SolidBrush(Color.Black)
         kgr.DrawString(Title, kfa, br1, 20, 20)
         kgr.DrawImage(PictureBox1.Image, 20, 60, 600, 450)

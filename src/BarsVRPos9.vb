@@ -383,8 +383,6 @@ Public Class BarsVRPos9
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim j, i, ndiv, nct As Integer
         Dim kct, kct2 As Date  '計算経過時間
-        Dim bfont As New Font("ＭＳ ゴシック", 9)
-        Dim sbrush As Brush = New SolidBrush(Color.Green)
 
         TimeWait = Val(TextBox1.Text)
         Button2.Enabled = False '中止ボタン禁止
@@ -523,8 +521,6 @@ Public Class BarsVRPos9
 
     '***ビットマップファイルの実行
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-        Dim bfont As New Font("ＭＳ ゴシック", 9)
-        Dim sbrush As Brush = New SolidBrush(Color.Green)
         Dim Fb, Fxb As String
         Dim Fentry As Integer 'ファイル変更ステップ数カウント用
         Dim nct, ndiv, kh As Integer
