@@ -220,7 +220,7 @@ Public Class BarsVRPos6
             sbuf = "角度No." + Str(Kstep)
             Lab4Buf = sbuf + "    角度" + Str(AngleN)
         End If
-        Label1.Text = Title + Chr(&HD) + Chr(&HA) + Lab7Buf + Space(7) + Lab4Buf
+        Label1.Text = Title + vbCrLf + Lab7Buf + Space(7) + Lab4Buf
         If KmousePoint > 0 Then Call MousePointDisp(gr)
         '
         '********** データの保存 ******
@@ -429,9 +429,9 @@ Public Class BarsVRPos6
         End If
         ' Total displacement is the vector length, for example δX 3 and δY 4 give 5.
         r2 = Sqrt(dlab(1) ^ 2 + dlab(2) ^ 2)
-        sbuf = "全δ" + Str(r2) + Chr(&HD) + Chr(&HA)
-        sbuf = sbuf + "δX " + Str(dlab(1)) + Chr(&HD) + Chr(&HA)
-        sbuf = sbuf + "δY " + Str(dlab(2)) + Chr(&HD) + Chr(&HA)
+        sbuf = "全δ" + Str(r2) + vbCrLf
+        sbuf = sbuf + "δX " + Str(dlab(1)) + vbCrLf
+        sbuf = sbuf + "δY " + Str(dlab(2)) + vbCrLf
         '
         dx = xx - 1 : dy = yy
         gr.DrawString(sbuf, font, Brushes.White, dx, dy)
