@@ -340,7 +340,7 @@ Module BarsVRCom
     Public Sub Dfile2InputU(ByVal fxx As String)
         ' Reads a Bars2D structure file. On a wrong first line it shows a message and returns with
         ' all model data unchanged.
-        Dim ielem, ipvib, incc, idmb, irs, icc2, iki As Integer
+        Dim ielem, ipvib, incc, idmb, irs, iki As Integer
         Dim ipoint, imat As Integer
         Dim strDatas() As String
         Dim inputfile As System.IO.StreamReader '入力ファイルのオブジェクト変数
@@ -461,10 +461,9 @@ Module BarsVRCom
         '材料データ
         inputfile.ReadLine()
         ' DataMat has 7 columns, so Mprop must not exceed 7.
-        icc2 = Mprop
         For imat = 1 To Nmat
             strDatas = inputfile.ReadLine().Split(New Char() {","c})
-            For incc = 1 To icc2
+            For incc = 1 To Mprop
                 DataMat(imat, incc) = CType(strDatas(incc), Single)
             Next
         Next imat
